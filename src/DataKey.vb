@@ -71,7 +71,7 @@ Public Class DataKey
 
         vN2 = nType
         sF = Right(sNodeKey, Len(sNodeKey) - p)
-        TvNodeKey.GetNodeValue(sF, vType, sValue)
+        TvNodeKey.ParseKey(sF, vType, sValue)
         oDS.viewType = vType '视图类型
         oDS.viewKey = sValue '视图关键数据
         '处理数据节点的实际条件
@@ -83,7 +83,7 @@ Public Class DataKey
         ' Everything before the last "|" holds the segments that supply the filter conditions.
         sF = Left(sNodeKey, p - 1)
         If vN2 = CESEnum_DataTvType.DataFolder Then
-            TvNodeKey.GetNodeValue(sF, vType, sValue)
+            TvNodeKey.ParseKey(sF, vType, sValue)
             ' The decoded value must read "fields:values". The comma-separated items before ":" go
             ' into each cond's f attribute. The items after it, split on treeNodeConst.cstSplit,
             ' go into v, matched by index, so there must be at least as many values as fields.
@@ -114,7 +114,7 @@ Public Class DataKey
             ' only one or two segments fit.
             For n = vLen - 1 To 0 Step -1
                 valSub = saryValue(n) '解析子节点
-                TvNodeKey.GetNodeValue(valSub, vType, sValue)
+                TvNodeKey.ParseKey(valSub, vType, sValue)
                 p = InStr(1, sValue, ":")
                 sF = Mid(sValue, 1, p - 1)
                 val = val & IIf(val = "", "", ":") & sF
@@ -208,7 +208,7 @@ Public Class DataKey
         Dim sN As String = Mid(sNodeKey, p + 1)
         okey = Mid(sNodeKey, 1, p - 1)
         Dim vValue As String = String.Empty
-        TvNodeKey.GetNodeValue(sN, vType, vValue)
+        TvNodeKey.ParseKey(sN, vType, vValue)
         ' oStateSet is a class instance, so these changes reach the caller even though it is
         ' passed ByVal.
         oStateSet.viewKey = vValue  '用户过滤方案的相关信息

@@ -108,7 +108,7 @@ Public Class TvNodeKey
 		If Not String.IsNullOrEmpty(selTxt) Then
 			txt = selTxt
 		Else
-			txt = DataKey.hpg(eType)
+			txt = DataKey.GetDataTypeImgKey(eType)
 		End If
 
 		rKey = String.Empty

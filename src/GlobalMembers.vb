@@ -1,0 +1,41 @@
+Public Class SidInfo
+    Public Property MultiPage As Boolean
+    Public Property PageSize As Integer
+End Class
+
+Public Class SibInfo
+    ''' <summary>The current user's id.</summary>
+    Public Property Id As Integer
+End Class
+
+Public Class GlobalContext
+    Public sid As New SidInfo
+    Public sib As New SibInfo
+    ''' <summary>The server session.</summary>
+    Public shy As ESServer
+End Class
+
+Public Class ESConf
+    Public Property DirectSql As Boolean
+End Class
+
+''' <summary>The program's global state, filled by Connect.</summary>
+Public Module GlobalMembers
+    Public gx As New GlobalContext
+    Public gESServer As ESServer
+    Public gESConf As New ESConf
+    Public gcn As Object
+
+    ''' <summary>Connects the server session named by the settings and fills the globals.</summary>
+    Public Sub Connect()
+        Dim s As New ESServer
+        s.Connect(AppConfig.ConnectionString, AppConfig.UserName)
+        gx.shy = s
+        gx.sib.Id = s.loginInfo.userId
+        gx.sid.MultiPage = AppConfig.MultiPage
+        gx.sid.PageSize = AppConfig.PageSize
+        gESServer = s
+        gESConf.DirectSql = AppConfig.DirectSql
+        gcn = s
+    End Sub
+End Module

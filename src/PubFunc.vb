@@ -1,0 +1,14 @@
+Public Module PubFunc
+    ''' <summary>Whether item is a whole item of the separated list, ignoring case.</summary>
+    Public Function ItemExists(item As String, list As String, separator As String) As Boolean
+        If String.IsNullOrEmpty(list) Then Return False
+        Return Array.Exists(Split(list, separator), Function(x) String.Equals(x, item, StringComparison.OrdinalIgnoreCase))
+    End Function
+
+    ''' <summary>Appends item to the separated list (unless noRepeat and it is there) and returns the list.</summary>
+    Public Function AppItemToList(item As String, ByRef list As String, separator As String, noRepeat As Boolean) As String
+        If noRepeat AndAlso ItemExists(item, list, separator) Then Return list
+        list = If(String.IsNullOrEmpty(list), item, list & separator & item)
+        Return list
+    End Function
+End Module
