@@ -38,4 +38,9 @@ Public Module GlobalMembers
         gESConf.DirectSql = AppConfig.DirectSql
         gcn = s
     End Sub
+
+    ''' <summary>The same lookup as Lang.Sug.</summary>
+    Public Function R(key As String, Optional defaultText As String = "") As String
+        Return Lang.Sug(key, defaultText)
+    End Function
 End Module

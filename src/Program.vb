@@ -1,7 +1,6 @@
 ''' <summary>The start: reads the settings, connects the session and opens the screen named on the command line.</summary>
 Public Module Program
     Public Function Main(args() As String) As Integer
-        Application.EnableVisualStyles()
         Try
             GlobalMembers.Connect()
         Catch ex As Exception
@@ -10,9 +9,30 @@ Public Module Program
         End Try
         Dim screen As String = If(args.Length > 0, args(0).ToLowerInvariant(), "")
         Select Case screen
+            Case "field"
+                Return ShowField(args)
             Case Else
                 Console.Error.WriteLine("Usage: ObtaTor.exe <screen> [arguments]")
                 Return 1
         End Select
+    End Function
+
+    ''' <summary>field &lt;rtTableId&gt; [fieldId]: the computed-field dialog on a template table.</summary>
+    Private Function ShowField(args() As String) As Integer
+        Dim repo As New ESRtTableRepo
+        repo.Connect(gESServer, "", "")
+        Dim tab As ESRtTable = repo.GetOne(CInt(args(1)))
+        If tab Is Nothing Then
+            Console.Error.WriteLine(repo.ErrDescription)
+            Return 1
+        End If
+        Dim fld As ESCore.ESAttchField = Nothing
+        If args.Length > 2 Then fld = tab.AttchFields.Find(Function(f) f.Id = CInt(args(2)))
+        Using frm As New frmDgn_AttchFldCompute
+            Dim ret = frm.ShowAndReturn(tab, fld)
+            Dim saved = If(fld, tab.AttchFields.LastOrDefault())
+            Console.WriteLine(If(ret = DialogResult.OK, "OK " & saved.Id & " " & saved.Name & " = " & saved.AttchExpr, ret.ToString()))
+        End Using
+        Return 0
     End Function
 End Module

@@ -25,4 +25,18 @@ Public Class ESServer
         End Using
         Current = Me
     End Sub
+
+    ''' <summary>The data tables of the database.</summary>
+    Public Function DataTables() As List(Of String)
+        Using cn = EsDb.Open(Me)
+            Return EsDb.DataTables(cn)
+        End Using
+    End Function
+
+    ''' <summary>The columns of a data table as (name, declared type) pairs.</summary>
+    Public Function Columns(table As String) As List(Of KeyValuePair(Of String, String))
+        Using cn = EsDb.Open(Me)
+            Return EsDb.Columns(cn, table)
+        End Using
+    End Function
 End Class

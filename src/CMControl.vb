@@ -1,0 +1,10 @@
+Public Class CMControl
+    ''' <summary>Opens the expression editor on the expression; True (and the new expression) on OK.</summary>
+    Public Shared Function FormulaEditor(ByRef expr As String, multi As Boolean, dataType As Enum_ExpDataType, useFor As Enum_esExpUseFor,
+                                         resultType As Enum_ExpDataType, tableName As String, a7 As String, a8 As String, a9 As Boolean,
+                                         a10 As Integer, a11 As String, a12 As String, a13 As String, a14 As Boolean) As Boolean
+        Using frm As New frmDgn_Exp
+            Return frm.ShowAndReturn(expr, multi, dataType, useFor, resultType, tableName, a7, a8, a9, a10, a11, a12, a13, "", a14) = DialogResult.OK
+        End Using
+    End Function
+End Class
