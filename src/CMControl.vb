@@ -7,4 +7,14 @@ Public Class CMControl
             Return frm.ShowAndReturn(expr, multi, dataType, useFor, resultType, tableName, a7, a8, a9, a10, a11, a12, a13, "", a14) = DialogResult.OK
         End Using
     End Function
+
+    ''' <summary>Opens the class picker on the classes of a standard type; True (and the class) when one is chosen.</summary>
+    Public Shared Function has(stdType As CESEnum_StdType, ByRef classId As Integer, ByRef classFullName As String, a4 As String,
+                               canAdd As Boolean, ByRef addNew As Boolean) As Boolean
+        Using frm As New frmDgn_SelectViewClass With {.Kind = "std" & CInt(stdType)}
+            Dim setACL As Boolean
+            has = frm.ShowAndReturn(classId, classFullName, a4, canAdd, setACL)
+            addNew = frm.AddedNew
+        End Using
+    End Function
 End Class

@@ -37,3 +37,7 @@ End Enum
 Public Enum ESEnum_Error
     err_FilterNoCriteria = vbObjectError + 1001
 End Enum
+
+Public Enum CESEnum_StdType
+    e2dBarcode = 5
+End Enum
