@@ -17,4 +17,15 @@ Public Class CMControl
             addNew = frm.AddedNew
         End Using
     End Function
+
+    ''' <summary>Stores a filter for reuse; a new one gets its DfId.</summary>
+    Public Shared Function SaveFilter(ByRef filter As CESType_DataFilter) As Boolean
+        Dim repo As New cDataFilterRepo
+        repo.Connect(gESServer, "", "")
+        With filter
+            If repo.Save(.DfId, .RtId, .TvType, .UserId, .TId, .DataType, .DataFilter, .FilterDesc) Then Return True
+        End With
+        ErrorControl.EchoError(repo, 0)
+        Return False
+    End Function
 End Class

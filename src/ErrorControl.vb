@@ -7,6 +7,7 @@ Public Module ErrorControl
     End Sub
 
     Public Sub EchoError(errNumber As Integer, errDescription As String, errSource As String, flag As Boolean, mode As Integer)
+        If errNumber = ESEnum_Error.err_FilterNoCriteria Then errDescription = Lang.Sug("R25420", "请设置查询条件")
         Show(If(String.IsNullOrEmpty(errSource), "", errSource & ": ") & errDescription & " (" & errNumber & ")")
     End Sub
 

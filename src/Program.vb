@@ -11,6 +11,8 @@ Public Module Program
         Select Case screen
             Case "field"
                 Return ShowField(args)
+            Case "filter"
+                Return ShowFilter(args)
             Case Else
                 Console.Error.WriteLine("Usage: ObtaTor.exe <screen> [arguments]")
                 Return 1
@@ -32,6 +34,20 @@ Public Module Program
             Dim ret = frm.ShowAndReturn(tab, fld)
             Dim saved = If(fld, tab.AttchFields.LastOrDefault())
             Console.WriteLine(If(ret = DialogResult.OK, "OK " & saved.Id & " " & saved.Name & " = " & saved.AttchExpr, ret.ToString()))
+        End Using
+        Return 0
+    End Function
+
+    ''' <summary>filter &lt;rtId&gt; &lt;type&gt;: the data-filter dialog on a template's tables (rtId "template/task table" for Todo and Done).</summary>
+    Private Function ShowFilter(args() As String) As Integer
+        Dim tp = CType([Enum].Parse(GetType(CESEnum_DataTvType), args(2), True), CESEnum_DataTvType)
+        Dim repo As New ESRtTableRepo
+        repo.Connect(gESServer, "", "")
+        Dim tabs As Object = repo.GetTables(CInt(args(1).Split("/"c)(0)))
+        Dim filter As String = ""
+        Using frm As New frmDat_DataFilter
+            Dim ret = frm.ShowAndReturn(args(1), tp, tabs, filter)
+            Console.WriteLine(If(ret = DialogResult.OK, "OK " & filter, ret.ToString()))
         End Using
         Return 0
     End Function

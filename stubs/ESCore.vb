@@ -45,6 +45,18 @@ End Namespace
 Public Class ESRtTableRepo
     Inherits ESRepoBase
 
+    ''' <summary>The template tables of one template.</summary>
+    Public Function GetTables(rtId As Integer) As ESRtTables
+        Dim tabs As New ESRtTables
+        ClearError()
+        Using cn = EsDb.Open(m_Conn)
+            For Each r As DataRow In EsDb.Query(cn, "SELECT id FROM es_rttables WHERE rtid=@p0 ORDER BY id", rtId).Rows
+                tabs.Add(GetOne(CInt(r("id"))))
+            Next
+        End Using
+        Return tabs
+    End Function
+
     Public Function GetOne(id As Integer) As ESRtTable
         ClearError()
         Try
