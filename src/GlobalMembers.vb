@@ -44,3 +44,12 @@ Public Module GlobalMembers
         Return Lang.Sug(key, defaultText)
     End Function
 End Module
+
+Partial Public Module GlobalMembers
+    ''' <summary>Opens the expression editor (as CMControl.FormulaEditor); the expression comes back on OK.</summary>
+    Public Sub ShowExpEditor(ByRef expr As String, multi As Boolean, dataType As Enum_ExpDataType, useFor As Enum_esExpUseFor,
+                             resultType As Enum_ExpDataType, tables As String, a7 As String, a8 As String, a9 As Boolean,
+                             a10 As Integer, a11 As String, a12 As String)
+        CMControl.FormulaEditor(expr, multi, dataType, useFor, resultType, tables, a7, a8, a9, a10, a11, a12, "", False)
+    End Sub
+End Module

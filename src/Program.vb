@@ -11,6 +11,8 @@ Public Module Program
         Select Case screen
             Case "field"
                 Return ShowField(args)
+            Case "view"
+                Return ShowView(args)
             Case Else
                 Console.Error.WriteLine("Usage: ObtaTor.exe <screen> [arguments]")
                 Return 1
@@ -32,6 +34,28 @@ Public Module Program
             Dim ret = frm.ShowAndReturn(tab, fld)
             Dim saved = If(fld, tab.AttchFields.LastOrDefault())
             Console.WriteLine(If(ret = DialogResult.OK, "OK " & saved.Id & " " & saved.Name & " = " & saved.AttchExpr, ret.ToString()))
+        End Using
+        Return 0
+    End Function
+
+    ''' <summary>view [id]: the view designer on a new view, or on the stored view with that id.</summary>
+    Private Function ShowView(args() As String) As Integer
+        Dim id As Integer = If(args.Length > 1, CInt(args(1)), 0)
+        Dim name As String = "", classId As Integer = 0
+        If id <> 0 Then
+            Dim repo As New ESDBViewRepo
+            repo.Connect(gESServer, "", "")
+            Dim v = repo.GetOne(id)
+            If v Is Nothing Then
+                Console.Error.WriteLine(repo.ErrDescription)
+                Return 1
+            End If
+            name = v.Name
+            classId = v.ClassId
+        End If
+        Using frm As New frmDgn_View
+            Dim ret = frm.ShowAndReturn(id, name, True, classId)
+            Console.WriteLine(If(ret = DialogResult.OK, "OK " & id & " " & name, ret.ToString()))
         End Using
         Return 0
     End Function

@@ -12,3 +12,11 @@ Public Module PubFunc
         Return list
     End Function
 End Module
+
+Partial Public Module PubFunc
+    ''' <summary>The items of listA that are not in listB (ignoring case), in listA's order.</summary>
+    Public Function SetMinus(listA As String, listB As String, separator As String) As String
+        If String.IsNullOrEmpty(listA) Then Return ""
+        Return String.Join(separator, Split(listA, separator).Where(Function(x) x <> "" AndAlso Not ItemExists(x, listB, separator)))
+    End Function
+End Module

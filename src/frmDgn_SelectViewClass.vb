@@ -18,6 +18,8 @@ Public Class frmDgn_SelectViewClass
     Public Property AddedNew As Boolean
 
     Private m_Repo As ESClassRepo(Of ESClassItem)
+    ''' <summary>The class chosen at OK (the tree's selection is gone once the dialog is closed under Mono).</summary>
+    Private m_Chosen As ESClassItem
 
     Public Sub New()
         ClientSize = New Size(324, 353)
@@ -33,7 +35,7 @@ Public Class frmDgn_SelectViewClass
         cmdAdd.Visible = canAdd
         LoadTree(classId)
         If ShowDialog() <> DialogResult.OK Then Return False
-        Dim c = DirectCast(tvClass.SelectedNode.Tag, ESClassItem)
+        Dim c = m_Chosen
         classId = c.Id
         className = c.FullName
         Return True
@@ -71,6 +73,7 @@ Public Class frmDgn_SelectViewClass
             ErrorControl.EchoMsg(Lang.Sug("R37053", "请选择分类"))
             Return
         End If
+        m_Chosen = DirectCast(tvClass.SelectedNode.Tag, ESClassItem)
         DialogResult = DialogResult.OK
         Close()
     End Sub

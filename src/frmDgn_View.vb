@@ -77,6 +77,8 @@ Friend Class frmDgn_View
         P2.Parent = Stab
         P3.Parent = Nothing
         P3.Parent = Stab
+        ' Mono shows a page only when the index changes, so it passes through -1 first.
+        Stab.SelectedIndex = -1
         Stab.SelectedIndex = 0
         ' The description is built only once, on the first mode change. Later mode switches keep
         ' whatever txtDesc already shows.

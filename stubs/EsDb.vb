@@ -12,7 +12,11 @@ Public Module EsDb
         "CREATE TABLE IF NOT EXISTS es_filters(dfid INTEGER PRIMARY KEY AUTOINCREMENT, rtid TEXT, tvtype INTEGER, userid INTEGER, tid INTEGER, datatype INTEGER, filter TEXT, filterdesc TEXT);" &
         "CREATE TABLE IF NOT EXISTS es_rttables(id INTEGER PRIMARY KEY AUTOINCREMENT, rtid INTEGER NOT NULL, name TEXT NOT NULL);" &
         "CREATE TABLE IF NOT EXISTS es_rtfields(rttid INTEGER NOT NULL, no INTEGER, name TEXT NOT NULL, alias TEXT, headmark INTEGER NOT NULL DEFAULT 0);" &
-        "CREATE TABLE IF NOT EXISTS es_attchfields(id INTEGER PRIMARY KEY AUTOINCREMENT, rtid INTEGER, rttid INTEGER, no INTEGER, name TEXT, expr TEXT, atype INTEGER);"
+        "CREATE TABLE IF NOT EXISTS es_attchfields(id INTEGER PRIMARY KEY AUTOINCREMENT, rtid INTEGER, rttid INTEGER, no INTEGER, name TEXT, expr TEXT, atype INTEGER);" &
+        "CREATE TABLE IF NOT EXISTS es_views(id INTEGER PRIMARY KEY AUTOINCREMENT, name TEXT NOT NULL UNIQUE COLLATE NOCASE, classid INTEGER NOT NULL DEFAULT 0, definetype INTEGER NOT NULL DEFAULT 0, basetables TEXT, filter TEXT, joincond TEXT, description TEXT, selectstmt TEXT, remark TEXT, authdesigners TEXT, useisnull INTEGER NOT NULL DEFAULT 0, isdistinct INTEGER NOT NULL DEFAULT 0, notaddrcidrel INTEGER NOT NULL DEFAULT 0);" &
+        "CREATE TABLE IF NOT EXISTS es_viewfields(viewid INTEGER NOT NULL, no INTEGER, name TEXT, realname TEXT, expr TEXT, basetype INTEGER NOT NULL DEFAULT 0);" &
+        "CREATE TABLE IF NOT EXISTS es_viewtabs(viewid INTEGER NOT NULL, tabno INTEGER, name TEXT, filter TEXT);" &
+        "CREATE TABLE IF NOT EXISTS es_viewtabflds(viewid INTEGER NOT NULL, tabno INTEGER, no INTEGER, alias TEXT, exp TEXT, basetype INTEGER NOT NULL DEFAULT 0);"
 
     ''' <summary>Opens the database named by a connection string or by a connected ESServer session.</summary>
     Public Function Open(conn As Object) As SqliteConnection

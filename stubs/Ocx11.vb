@@ -47,6 +47,8 @@ Namespace Ocx11
             Items.Clear()
         End Sub
 
+        Public Property UseSelectable As Boolean = True
+
         <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)>
         Public Property ItemData As Object
             Get
@@ -120,6 +122,8 @@ Namespace Ocx11
         Public Sub New()
             MyBase.New(New DataGridViewPopButtonCell())
             SortMode = DataGridViewColumnSortMode.NotSortable
+            ' The text changes through the button, Delete and paste only.
+            [ReadOnly] = True
         End Sub
     End Class
 
@@ -254,9 +258,9 @@ Namespace Ocx11
             End If
             col.Name = header
             col.HeaderText = header
-            col.Width = Math.Max(width, 2)
+            col.Width = Math.Max(width, col.MinimumWidth)
             col.Visible = visible AndAlso width > 0
-            col.ReadOnly = (editStyle = CESEnum_GridColEditStyle.eReadOnly)
+            col.ReadOnly = (editStyle = CESEnum_GridColEditStyle.eReadOnly OrElse editStyle = CESEnum_GridColEditStyle.ePopButton)
             col.HeaderCell.Style.Alignment = alignment
             Columns.Insert(Columns.Count - 1, col)
         End Sub
@@ -334,7 +338,7 @@ Namespace Ocx11
             If CurrentCell IsNot Nothing AndAlso IsPopCell(CurrentCell.RowIndex, CurrentCell.ColumnIndex) Then
                 Dim r = CurrentCell.RowIndex, c = CurrentCell.ColumnIndex
                 If e.KeyCode = Keys.Delete Then
-                    RaiseEvent popClear(r, c)
+                    ClearPop(r, c)
                     Return True
                 ElseIf e.KeyData = (Keys.Control Or Keys.V) AndAlso CanPaste2Popup AndAlso Clipboard.ContainsText() Then
                     PastePop(r, c, Clipboard.GetText())
@@ -343,6 +347,12 @@ Namespace Ocx11
             End If
             Return MyBase.ProcessDataGridViewKey(e)
         End Function
+
+        ''' <summary>Delete on a pop-button cell: makes it current and raises popClear.</summary>
+        Public Sub ClearPop(row As Integer, col As Integer)
+            CurrentCell = Rows(row).Cells(col)
+            RaiseEvent popClear(row, col)
+        End Sub
 
         ''' <summary>Writes pasted text into a pop-button cell and raises AfterPopPaste.</summary>
         Public Sub PastePop(row As Integer, col As Integer, text As String)

@@ -92,7 +92,7 @@ Public Class cExpressionWrapper
         End Try
     End Function
 
-    Private Shared Function BaseTypeOf(decl As String) As CESEnum_BaseType
+    Public Shared Function BaseTypeOf(decl As String) As CESEnum_BaseType
         If decl.Contains("INT") OrElse decl.Contains("NUM") OrElse decl.Contains("DEC") OrElse decl.Contains("REAL") OrElse decl.Contains("DOUB") OrElse decl.Contains("FLOA") Then Return CESEnum_BaseType.Number
         If decl.Contains("DATE") OrElse decl.Contains("TIME") Then Return CESEnum_BaseType.DateTime
         If decl = "" OrElse decl = "NULL" Then Return CESEnum_BaseType.Vary
