@@ -13,6 +13,8 @@ Public Module Program
                 Return ShowField(args)
             Case "filter"
                 Return ShowFilter(args)
+            Case "view"
+                Return ShowView(args)
             Case Else
                 Console.Error.WriteLine("Usage: ObtaTor.exe <screen> [arguments]")
                 Return 1
@@ -38,16 +40,53 @@ Public Module Program
         Return 0
     End Function
 
-    ''' <summary>filter &lt;rtId&gt; &lt;type&gt;: the data-filter dialog on a template's tables (rtId "template/task table" for Todo and Done).</summary>
+    ''' <summary>
+    ''' filter &lt;rtId&gt; &lt;type&gt;: the data-filter dialog on a template's tables (rtId "template/task
+    ''' table" for Todo and Done), or for View on the view's query (rtId the view's id).
+    ''' </summary>
     Private Function ShowFilter(args() As String) As Integer
         Dim tp = CType([Enum].Parse(GetType(CESEnum_DataTvType), args(2), True), CESEnum_DataTvType)
-        Dim repo As New ESRtTableRepo
-        repo.Connect(gESServer, "", "")
-        Dim tabs As Object = repo.GetTables(CInt(args(1).Split("/"c)(0)))
+        Dim tabs As Object
+        If tp = CESEnum_DataTvType.View Then
+            Dim views As New ESDBViewRepo
+            views.Connect(gESServer, "", "")
+            Dim v = views.GetOne(CInt(args(1)))
+            If v Is Nothing Then
+                Console.Error.WriteLine(views.ErrDescription)
+                Return 1
+            End If
+            tabs = New cESQry(v)
+        Else
+            Dim repo As New ESRtTableRepo
+            repo.Connect(gESServer, "", "")
+            tabs = repo.GetTables(CInt(args(1).Split("/"c)(0)))
+        End If
         Dim filter As String = ""
         Using frm As New frmDat_DataFilter
             Dim ret = frm.ShowAndReturn(args(1), tp, tabs, filter)
             Console.WriteLine(If(ret = DialogResult.OK, "OK " & filter, ret.ToString()))
+        End Using
+        Return 0
+    End Function
+
+    ''' <summary>view [id]: the view designer on a new view, or on the stored view with that id.</summary>
+    Private Function ShowView(args() As String) As Integer
+        Dim id As Integer = If(args.Length > 1, CInt(args(1)), 0)
+        Dim name As String = "", classId As Integer = 0
+        If id <> 0 Then
+            Dim repo As New ESDBViewRepo
+            repo.Connect(gESServer, "", "")
+            Dim v = repo.GetOne(id)
+            If v Is Nothing Then
+                Console.Error.WriteLine(repo.ErrDescription)
+                Return 1
+            End If
+            name = v.Name
+            classId = v.ClassId
+        End If
+        Using frm As New frmDgn_View
+            Dim ret = frm.ShowAndReturn(id, name, True, classId)
+            Console.WriteLine(If(ret = DialogResult.OK, "OK " & id & " " & name, ret.ToString()))
         End Using
         Return 0
     End Function

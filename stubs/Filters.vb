@@ -8,6 +8,17 @@ Public Class cESQry
     ''' <summary>The view's fields: name and the "Table.Field" expression it shows.</summary>
     Public Property Fields As New List(Of KeyValuePair(Of String, String))
 
+    Public Sub New()
+    End Sub
+
+    ''' <summary>The query of a view: its tables (a compound view's from its definition) and fields.</summary>
+    Public Sub New(view As ESDBView)
+        Tables = If(view.DefineType = CESEnum_ViewDefineType.CESEnum_ViewDefineType_Union, view.UnionDefine.TableNames, view.BaseTables)
+        For Each f As ESDBField In view.Fields
+            Fields.Add(New KeyValuePair(Of String, String)(f.Name, f.Expr))
+        Next
+    End Sub
+
     ''' <summary>A condition on a view field's name is put on the expression it shows.</summary>
     Public Function ReplaceFilterFlds(filter As String) As String
         Return FilterXml.MapFields(filter, Function(f)

@@ -145,4 +145,27 @@ Public Class DataFilterTests
             Assert.Equal({False, False, True}, visible)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ViewFiltersUseTheViewsTables()
+        Using db = MakeDb()
+            Dim v As New ESDBView With {.Name = "v1", .BaseTables = "orders"}
+            v.Fields.Add(New ESDBField With {.Name = "amount", .Expr = "orders.qty"})
+            Dim m As New cESM
+            m.Connect(gESServer, "", "")
+            Assert.True(m.SaveView(v))
+            Dim fields As String() = Nothing, shown As String = Nothing
+            Ui.OnShown(Of frmDat_DataFilter)(Sub(f)
+                                                  Dim g = Grid(f)
+                                                  fields = DirectCast(g.Columns(0), DataGridViewComboBoxColumn).Items.Cast(Of String)().ToArray()
+                                                  shown = CStr(g.Rows(0).Cells(0).Value)
+                                                  Ui.Click(f, "btnCancel")
+                                              End Sub)
+            Using frm As New frmDat_DataFilter
+                frm.ShowAndReturn(CStr(v.Id), CESEnum_DataTvType.View, New cESQry(v), "<conds><cond f=""amount"" op=""="" v=""1"" /></conds>")
+            End Using
+            Assert.Equal({"orders.id", "orders.qty", "orders.made", "orders.customer"}, fields)
+            Assert.Equal("orders.qty", shown)
+        End Using
+    End Sub
 End Class
