@@ -12,7 +12,9 @@ Public Module EsDb
         "CREATE TABLE IF NOT EXISTS es_filters(dfid INTEGER PRIMARY KEY AUTOINCREMENT, rtid TEXT, tvtype INTEGER, userid INTEGER, tid INTEGER, datatype INTEGER, filter TEXT, filterdesc TEXT);" &
         "CREATE TABLE IF NOT EXISTS es_rttables(id INTEGER PRIMARY KEY AUTOINCREMENT, rtid INTEGER NOT NULL, name TEXT NOT NULL);" &
         "CREATE TABLE IF NOT EXISTS es_rtfields(rttid INTEGER NOT NULL, no INTEGER, name TEXT NOT NULL, alias TEXT, headmark INTEGER NOT NULL DEFAULT 0);" &
-        "CREATE TABLE IF NOT EXISTS es_attchfields(id INTEGER PRIMARY KEY AUTOINCREMENT, rtid INTEGER, rttid INTEGER, no INTEGER, name TEXT, expr TEXT, atype INTEGER);"
+        "CREATE TABLE IF NOT EXISTS es_attchfields(id INTEGER PRIMARY KEY AUTOINCREMENT, rtid INTEGER, rttid INTEGER, no INTEGER, name TEXT, expr TEXT, atype INTEGER);" &
+        "CREATE TABLE IF NOT EXISTS es_2dbarcodes(id INTEGER PRIMARY KEY AUTOINCREMENT, name TEXT NOT NULL, codetype INTEGER, partnum INTEGER, splitchars TEXT, logoname TEXT, logopath TEXT, othercandesign INTEGER, purebarcode INTEGER, textstyle TEXT, eclevel INTEGER, protectivestrip INTEGER, builtin INTEGER NOT NULL DEFAULT 0, weburl TEXT, classid INTEGER, creuid INTEGER, creuname TEXT, upduid INTEGER, upduname TEXT);" &
+        "CREATE TABLE IF NOT EXISTS es_2dbarcodeparts(id INTEGER PRIMARY KEY AUTOINCREMENT, modelid INTEGER NOT NULL, no INTEGER, name TEXT NOT NULL);"
 
     ''' <summary>Opens the database named by a connection string or by a connected ESServer session.</summary>
     Public Function Open(conn As Object) As SqliteConnection

@@ -47,6 +47,9 @@ Namespace Ocx11
             Items.Clear()
         End Sub
 
+        ''' <summary>A designer property of the library's combo box, kept for the designers.</summary>
+        Public Property UseSelectable As Boolean = True
+
         <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)>
         Public Property ItemData As Object
             Get
@@ -68,6 +71,14 @@ Namespace Ocx11
 
     Public Class MyGroupBox
         Inherits GroupBox
+
+        Public Sub New()
+        End Sub
+
+        ''' <summary>As the designer makes it: the box joins the form's components.</summary>
+        Public Sub New(container As System.ComponentModel.IContainer)
+            container.Add(Me)
+        End Sub
     End Class
 
     ''' <summary>A tree addressed by node keys.</summary>
@@ -143,7 +154,14 @@ Namespace Ocx11
         End Function
 
         Public Sub set_Text(row As Integer, col As Integer, value As String)
-            Rows(row).Cells(DataColumn(col)).Value = value
+            WriteCell(row, DataColumn(col), value)
+        End Sub
+
+        ''' <summary>Writes a cell; an editor open on it (EditOnEnter) shows the new value, so ending the edit keeps it.</summary>
+        Friend Sub WriteCell(row As Integer, col As Integer, value As Object)
+            Rows(row).Cells(col).Value = value
+            Dim box = TryCast(EditingControl, TextBox)
+            If box IsNot Nothing AndAlso CurrentCellAddress = New Point(col, row) Then box.Text = If(value Is Nothing, "", value.ToString())
         End Sub
 
         Public Function get_Checked(row As Integer) As Boolean
@@ -254,7 +272,7 @@ Namespace Ocx11
             End If
             col.Name = header
             col.HeaderText = header
-            col.Width = Math.Max(width, 2)
+            col.Width = Math.Max(width, col.MinimumWidth)
             col.Visible = visible AndAlso width > 0
             col.ReadOnly = (editStyle = CESEnum_GridColEditStyle.eReadOnly)
             col.HeaderCell.Style.Alignment = alignment
@@ -267,7 +285,7 @@ Namespace Ocx11
                 Rows.Add()
             End While
             For i As Integer = 0 To values.Length - 1
-                Rows(row).Cells(DataColumn(i + 1)).Value = values(i)
+                WriteCell(row, DataColumn(i + 1), values(i))
             Next
         End Sub
 
