@@ -29,7 +29,7 @@ Namespace EsBarcode
             Throw New ArgumentException("Unknown code type " & codeType & ".")
         End Function
 
-        Private Shared Function Options(codeType As Integer, width As Integer, height As Integer, showText As Boolean, level As Integer) As EncodingOptions
+        Private Shared Function Options(codeType As Integer, width As Integer, height As Integer, pureBarcode As Boolean, level As Integer) As EncodingOptions
             Dim o As EncodingOptions
             Select Case codeType
                 Case 1
@@ -43,8 +43,9 @@ Namespace EsBarcode
             End Select
             o.Width = width
             o.Height = height
-            o.Margin = If(codeType <= 3, 1, 10)
-            o.PureBarcode = Not showText
+            ' Linear codes keep ZXing's quiet zone; the 2D codes get a narrow one, the picture's edge adding to it.
+            If codeType <= 3 Then o.Margin = 1
+            o.PureBarcode = pureBarcode
             Return o
         End Function
 
@@ -103,25 +104,27 @@ Namespace EsBarcode
 
         ''' <summary>
         ''' The barcode image of a value: a logo in the middle of a QR code, the value under linear codes
-        ''' in the text style's font when showText, error level 1-4 (H, Q, M, L) for QR, and for EAN-13 a
-        ''' protective strip (bearer bars along the top and bottom edges).
+        ''' in the text style's font unless pureBarcode, error level 1-4 (H, Q, M, L) for QR, and for EAN-13 a
+        ''' protective strip (a black bar along the top and the bottom edge, clear of the code).
         ''' </summary>
         Public Function Encode(value As String, codeType As Integer, width As Integer, height As Integer, withLogo As Boolean, logoPath As String,
-                               showText As Boolean, textStyle As String, errorCorrectionLevel As Integer, protectiveStrip As Boolean) As Image
+                               pureBarcode As Boolean, textStyle As String, errorCorrectionLevel As Integer, protectiveStrip As Boolean) As Image
             m_TextStyle = textStyle
             m_Level = errorCorrectionLevel
             m_Logo = If(withLogo AndAlso codeType = 1, logoPath, "")
             m_Strip = protectiveStrip AndAlso codeType = 7
-            Dim o = Options(codeType, width, height, showText, m_Level)
+            Dim t = If(m_Strip, StripWidth(height), 0)
+            Dim o = Options(codeType, width, height - 4 * t, pureBarcode, m_Level)
             Dim f = StyleFont(textStyle)
             Dim r As New BitmapRenderer With {.TextFont = New Font(f.Key, f.Value)}
-            Dim bmp = r.Render(Matrix(value, codeType, o), Format(codeType), value, o)
+            Dim code = r.Render(Matrix(value, codeType, o), Format(codeType), value, o)
+            If Not m_Strip AndAlso m_Logo = "" Then Return code
+            Dim bmp As New Bitmap(code.Width, code.Height + 4 * t)
             Using g = Graphics.FromImage(bmp)
-                If m_Strip Then
-                    Dim t = StripWidth(bmp.Height)
-                    g.FillRectangle(Brushes.Black, 0, 0, bmp.Width, t)
-                    g.FillRectangle(Brushes.Black, 0, bmp.Height - t, bmp.Width, t)
-                End If
+                g.Clear(Color.White)
+                g.DrawImageUnscaled(code, 0, 2 * t)
+                g.FillRectangle(Brushes.Black, 0, 0, bmp.Width, t)
+                g.FillRectangle(Brushes.Black, 0, bmp.Height - t, bmp.Width, t)
                 If m_Logo <> "" Then
                     Using logo = Image.FromFile(m_Logo)
                         Dim rc = LogoRect(bmp.Width, bmp.Height)
@@ -130,11 +133,12 @@ Namespace EsBarcode
                     End Using
                 End If
             End Using
+            code.Dispose()
             Return bmp
         End Function
 
         Private Shared Function StripWidth(height As Integer) As Integer
-            Return Math.Max(3, height \ 20)
+            Return Math.Max(3, height \ 24)
         End Function
 
         Private Shared Function LogoRect(width As Integer, height As Integer) As Rectangle
@@ -143,41 +147,44 @@ Namespace EsBarcode
         End Function
 
         ''' <summary>Saves the barcode by the file's extension: png, bmp, tif, jpg from the image; svg drawn anew by ZXing's SVG writer.</summary>
-        Public Sub saveBarcodeFile(image As Image, value As String, codeType As Integer, width As Integer, height As Integer, filePath As String, showText As Boolean)
+        Public Sub saveBarcodeFile(image As Image, value As String, codeType As Integer, width As Integer, height As Integer, filePath As String, pureBarcode As Boolean)
             Select Case IO.Path.GetExtension(filePath).ToLowerInvariant()
                 Case ".png" : image.Save(filePath, Imaging.ImageFormat.Png)
                 Case ".bmp" : image.Save(filePath, Imaging.ImageFormat.Bmp)
                 Case ".tif", ".tiff" : image.Save(filePath, Imaging.ImageFormat.Tiff)
                 Case ".jpg", ".jpeg" : image.Save(filePath, Imaging.ImageFormat.Jpeg)
-                Case ".svg" : IO.File.WriteAllText(filePath, Svg(value, codeType, width, height, showText))
+                Case ".svg" : IO.File.WriteAllText(filePath, Svg(value, codeType, width, height, pureBarcode))
                 Case Else : Throw New NotSupportedException("A barcode is saved as png, svg, bmp, tif or jpg: " & filePath)
             End Select
         End Sub
 
-        Private Function Svg(value As String, codeType As Integer, width As Integer, height As Integer, showText As Boolean) As String
-            Dim o = Options(codeType, width, height, showText, m_Level)
+        ''' <summary>The SVG of the barcode, with the last Encode's error level, font, strip and logo.</summary>
+        Private Function Svg(value As String, codeType As Integer, width As Integer, height As Integer, pureBarcode As Boolean) As String
+            Dim t = If(m_Strip AndAlso codeType = 7, StripWidth(height), 0)
+            Dim o = Options(codeType, width, height - 4 * t, pureBarcode, m_Level)
             Dim f = StyleFont(m_TextStyle)
             Dim r As New SvgRenderer With {.FontName = f.Key, .FontSize = f.Value}
             Dim img = r.Render(Matrix(value, codeType, o), Format(codeType), value, o)
-            Dim extra As New Text.StringBuilder
-            If m_Strip AndAlso codeType = 7 Then
-                Dim t = StripWidth(img.Height)
-                extra.AppendFormat("<rect x=""0"" y=""0"" width=""{0}"" height=""{1}"" fill=""#000000""/>", img.Width, t)
-                extra.AppendFormat("<rect x=""0"" y=""{0}"" width=""{1}"" height=""{2}"" fill=""#000000""/>", img.Height - t, img.Width, t)
+            Dim content = img.Content, h = img.Height + 4 * t
+            Dim open = content.IndexOf(">"c, content.IndexOf("<svg", StringComparison.Ordinal)) + 1, close = content.LastIndexOf("</svg>", StringComparison.Ordinal)
+            Dim head = Text.RegularExpressions.Regex.Replace(content.Substring(0, open), "viewBox=""[^""]*""", "viewBox=""0 0 " & img.Width & " " & h & """")
+            Dim sb As New Text.StringBuilder(head)
+            sb.AppendFormat("<g transform=""translate(0,{0})"">", 2 * t).Append(content, open, close - open).Append("</g>")
+            If t > 0 Then
+                sb.AppendFormat("<rect x=""0"" y=""0"" width=""{0}"" height=""{1}"" fill=""#000000""/>", img.Width, t)
+                sb.AppendFormat("<rect x=""0"" y=""{0}"" width=""{1}"" height=""{2}"" fill=""#000000""/>", h - t, img.Width, t)
             End If
             If m_Logo <> "" AndAlso codeType = 1 Then
-                Dim rc = LogoRect(img.Width, img.Height)
+                Dim rc = LogoRect(img.Width, h)
                 Dim png As New IO.MemoryStream
                 Using logo = Image.FromFile(m_Logo)
                     logo.Save(png, Imaging.ImageFormat.Png)
                 End Using
-                extra.AppendFormat("<rect x=""{0}"" y=""{1}"" width=""{2}"" height=""{3}"" fill=""#FFFFFF""/>", rc.X - 2, rc.Y - 2, rc.Width + 4, rc.Height + 4)
-                extra.AppendFormat("<image x=""{0}"" y=""{1}"" width=""{2}"" height=""{3}"" xlink:href=""data:image/png;base64,{4}""/>",
-                                   rc.X, rc.Y, rc.Width, rc.Height, Convert.ToBase64String(png.ToArray()))
+                sb.AppendFormat("<rect x=""{0}"" y=""{1}"" width=""{2}"" height=""{3}"" fill=""#FFFFFF""/>", rc.X - 2, rc.Y - 2, rc.Width + 4, rc.Height + 4)
+                sb.AppendFormat("<image xmlns:xlink=""http://www.w3.org/1999/xlink"" x=""{0}"" y=""{1}"" width=""{2}"" height=""{3}"" xlink:href=""data:image/png;base64,{4}""/>",
+                                rc.X, rc.Y, rc.Width, rc.Height, Convert.ToBase64String(png.ToArray()))
             End If
-            Dim svgText = img.Content
-            Dim i = svgText.LastIndexOf("</svg>", StringComparison.Ordinal)
-            Return svgText.Substring(0, i) & extra.ToString() & svgText.Substring(i)
+            Return sb.Append(content.Substring(close)).ToString()
         End Function
 
         ''' <summary>The text of the barcode found in the image, or "" when none is found.</summary>
