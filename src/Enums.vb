@@ -41,3 +41,15 @@ End Enum
 Public Enum CESEnum_StdType
     e2dBarcode = 5
 End Enum
+
+''' <summary>The barcode symbologies of a 2D-barcode model (ESStd2dBarCode.CodeType).</summary>
+Public Enum CESEnum_CodeType
+    eQRCode = 1
+    ePDF417 = 2
+    eDataMatrix = 3
+    eCode128 = 4
+    eCode39 = 5
+    eITF = 6
+    eEan13 = 7
+    eCode39Extended = 8
+End Enum

@@ -11,4 +11,16 @@ Public Module PubFunc
         list = If(String.IsNullOrEmpty(list), item, list & separator & item)
         Return list
     End Function
+
+    ''' <summary>The text trimmed, without control characters, quotes, angle brackets, commas or "|" (the characters that break the lists and markup names go into).</summary>
+    Public Function ClearSpecChar(s As String) As String
+        If s Is Nothing Then Return ""
+        Return New String(s.Where(Function(c) Not Char.IsControl(c) AndAlso "'""<>,|".IndexOf(c) < 0).ToArray()).Trim()
+    End Function
+
+    ''' <summary>The attribute of the node, or the default when the node or the attribute is missing.</summary>
+    Public Function getNodeAttr(node As XmlNode, attrName As String, defaultValue As String) As String
+        Dim a = If(node Is Nothing OrElse node.Attributes Is Nothing, Nothing, node.Attributes(attrName))
+        Return If(a Is Nothing, defaultValue, a.Value)
+    End Function
 End Module

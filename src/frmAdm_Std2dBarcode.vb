@@ -691,7 +691,7 @@ Public Class frmAdm_Std2dBarcode
 
         ' MakeContent builds its separator with the same MakeSplitCharsSpec call, so encoding and
         ' decoding agree on it.
-        Dim arr = barcodeReaderResult.Split(mItem.MakeSplitCharsSpec(txtSplitChars.Text))
+        Dim arr = Split(barcodeReaderResult, mItem.MakeSplitCharsSpec(txtSplitChars.Text))
         ' Only as many parts as both sides have are written. Three rows and "A|B" fill rows 1 and
         ' 2, and the third row keeps its earlier text.
         Dim nLen As Integer = Math.Min(grdContentOnPageDecoder.RowCount, arr.Length)
@@ -780,7 +780,7 @@ Public Class frmAdm_Std2dBarcode
         Dim dfont As New System.Drawing.Text.InstalledFontCollection
         Dim dict As New Dictionary(Of String, String)
         For Each ff As FontFamily In dfont.Families
-            dict.Add(ff.Name, ff.Name)
+            dict(ff.Name) = ff.Name
         Next
 
         Dim font As String = ""

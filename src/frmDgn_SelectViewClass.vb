@@ -18,6 +18,7 @@ Public Class frmDgn_SelectViewClass
     Public Property AddedNew As Boolean
 
     Private m_Repo As ESClassRepo(Of ESClassItem)
+    Private m_Chosen As ESClassItem
 
     Public Sub New()
         ClientSize = New Size(324, 353)
@@ -33,7 +34,7 @@ Public Class frmDgn_SelectViewClass
         cmdAdd.Visible = canAdd
         LoadTree(classId)
         If ShowDialog() <> DialogResult.OK Then Return False
-        Dim c = DirectCast(tvClass.SelectedNode.Tag, ESClassItem)
+        Dim c = m_Chosen
         classId = c.Id
         className = c.FullName
         Return True
@@ -71,6 +72,8 @@ Public Class frmDgn_SelectViewClass
             ErrorControl.EchoMsg(Lang.Sug("R37053", "请选择分类"))
             Return
         End If
+        ' Kept here: under Mono the tree has no selected node any more once the dialog is closed.
+        m_Chosen = DirectCast(tvClass.SelectedNode.Tag, ESClassItem)
         DialogResult = DialogResult.OK
         Close()
     End Sub
