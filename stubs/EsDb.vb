@@ -16,7 +16,9 @@ Public Module EsDb
         "CREATE TABLE IF NOT EXISTS es_views(id INTEGER PRIMARY KEY AUTOINCREMENT, name TEXT NOT NULL UNIQUE COLLATE NOCASE, classid INTEGER NOT NULL DEFAULT 0, definetype INTEGER NOT NULL DEFAULT 0, basetables TEXT, filter TEXT, joincond TEXT, description TEXT, selectstmt TEXT, remark TEXT, authdesigners TEXT, useisnull INTEGER NOT NULL DEFAULT 0, isdistinct INTEGER NOT NULL DEFAULT 0, notaddrcidrel INTEGER NOT NULL DEFAULT 0);" &
         "CREATE TABLE IF NOT EXISTS es_viewfields(viewid INTEGER NOT NULL, no INTEGER, name TEXT, realname TEXT, expr TEXT, basetype INTEGER NOT NULL DEFAULT 0);" &
         "CREATE TABLE IF NOT EXISTS es_viewtabs(viewid INTEGER NOT NULL, tabno INTEGER, name TEXT, filter TEXT);" &
-        "CREATE TABLE IF NOT EXISTS es_viewtabflds(viewid INTEGER NOT NULL, tabno INTEGER, no INTEGER, alias TEXT, exp TEXT, basetype INTEGER NOT NULL DEFAULT 0);"
+        "CREATE TABLE IF NOT EXISTS es_viewtabflds(viewid INTEGER NOT NULL, tabno INTEGER, no INTEGER, alias TEXT, exp TEXT, basetype INTEGER NOT NULL DEFAULT 0);" &
+        "CREATE TABLE IF NOT EXISTS es_2dbarcodes(id INTEGER PRIMARY KEY AUTOINCREMENT, name TEXT NOT NULL, codetype INTEGER, partnum INTEGER, splitchars TEXT, logoname TEXT, logopath TEXT, othercandesign INTEGER, purebarcode INTEGER, textstyle TEXT, eclevel INTEGER, protectivestrip INTEGER, builtin INTEGER NOT NULL DEFAULT 0, weburl TEXT, classid INTEGER, creuid INTEGER, creuname TEXT, upduid INTEGER, upduname TEXT);" &
+        "CREATE TABLE IF NOT EXISTS es_2dbarcodeparts(id INTEGER PRIMARY KEY AUTOINCREMENT, modelid INTEGER NOT NULL, no INTEGER, name TEXT NOT NULL);"
 
     ''' <summary>Opens the database named by a connection string or by a connected ESServer session.</summary>
     Public Function Open(conn As Object) As SqliteConnection
