@@ -21,22 +21,17 @@ Namespace ESCore
 
         ''' <summary>A new field (Id 0) is inserted and gets its Id; an existing one is updated.</summary>
         Public Function Save(field As ESAttchField) As Boolean
-            ClearError()
-            Try
-                Using cn = EsDb.Open(m_Conn)
-                    If field.Id = 0 Then
-                        EsDb.Exec(cn, "INSERT INTO es_attchfields(rtid, rttid, no, name, expr, atype) VALUES(@p0,@p1,@p2,@p3,@p4,@p5)",
-                                  field.RtId, field.RttId, field.No, field.Name, field.AttchExpr, CInt(field.AttchType))
-                        field.Id = EsDb.LastId(cn)
-                    Else
-                        EsDb.Exec(cn, "UPDATE es_attchfields SET name=@p1, expr=@p2, no=@p3 WHERE id=@p0",
-                                  field.Id, field.Name, field.AttchExpr, field.No)
-                    End If
-                End Using
-                Return True
-            Catch ex As Exception
-                Return Fail(-1, ex.Message)
-            End Try
+            Return Run(Function(cn)
+                           If field.Id = 0 Then
+                               EsDb.Exec(cn, "INSERT INTO es_attchfields(rtid, rttid, no, name, expr, atype) VALUES(@p0,@p1,@p2,@p3,@p4,@p5)",
+                                         field.RtId, field.RttId, field.No, field.Name, field.AttchExpr, CInt(field.AttchType))
+                               field.Id = EsDb.LastId(cn)
+                           Else
+                               EsDb.Exec(cn, "UPDATE es_attchfields SET name=@p1, expr=@p2, no=@p3 WHERE id=@p0",
+                                         field.Id, field.Name, field.AttchExpr, field.No)
+                           End If
+                           Return True
+                       End Function, False)
         End Function
     End Class
 End Namespace
@@ -58,27 +53,21 @@ Public Class ESRtTableRepo
     End Function
 
     Public Function GetOne(id As Integer) As ESRtTable
-        ClearError()
-        Try
-            Using cn = EsDb.Open(m_Conn)
-                Dim t = EsDb.Query(cn, "SELECT id, rtid, name FROM es_rttables WHERE id=@p0", id)
-                If t.Rows.Count = 0 Then
-                    Fail(-1, "Template table " & id & " not found.")
-                    Return Nothing
-                End If
-                Dim tab As New ESRtTable With {.Id = CInt(t.Rows(0)("id")), .RtId = CInt(t.Rows(0)("rtid")), .Name = CStr(t.Rows(0)("name"))}
-                For Each r As DataRow In EsDb.Query(cn, "SELECT name, alias, headmark FROM es_rtfields WHERE rttid=@p0 ORDER BY no", id).Rows
-                    tab.Fields.Add(New ESRtField With {.Name = CStr(r("name")), .Alias = If(IsDBNull(r("alias")), "", CStr(r("alias"))), .HeadMark = CInt(r("headmark"))})
-                Next
-                For Each r As DataRow In EsDb.Query(cn, "SELECT id, rtid, rttid, no, name, expr, atype FROM es_attchfields WHERE rttid=@p0 ORDER BY no", id).Rows
-                    tab.AttchFields.Add(New ESCore.ESAttchField With {.Id = CInt(r("id")), .RtId = CInt(r("rtid")), .RttId = CInt(r("rttid")), .No = CInt(r("no")),
-                                        .Name = CStr(r("name")), .AttchExpr = CStr(r("expr")), .AttchType = CType(CInt(r("atype")), ESCore.CESEnum_AttchFldType)})
-                Next
-                Return tab
-            End Using
-        Catch ex As Exception
-            Fail(-1, ex.Message)
-            Return Nothing
-        End Try
+        Return Run(Function(cn)
+                       Dim t = EsDb.Query(cn, "SELECT id, rtid, name FROM es_rttables WHERE id=@p0", id)
+                       If t.Rows.Count = 0 Then
+                           Fail(-1, "Template table " & id & " not found.")
+                           Return Nothing
+                       End If
+                       Dim tab As New ESRtTable With {.Id = CInt(t.Rows(0)("id")), .RtId = CInt(t.Rows(0)("rtid")), .Name = CStr(t.Rows(0)("name"))}
+                       For Each r As DataRow In EsDb.Query(cn, "SELECT name, alias, headmark FROM es_rtfields WHERE rttid=@p0 ORDER BY no", id).Rows
+                           tab.Fields.Add(New ESRtField With {.Name = CStr(r("name")), .Alias = If(IsDBNull(r("alias")), "", CStr(r("alias"))), .HeadMark = CInt(r("headmark"))})
+                       Next
+                       For Each r As DataRow In EsDb.Query(cn, "SELECT id, rtid, rttid, no, name, expr, atype FROM es_attchfields WHERE rttid=@p0 ORDER BY no", id).Rows
+                           tab.AttchFields.Add(New ESCore.ESAttchField With {.Id = CInt(r("id")), .RtId = CInt(r("rtid")), .RttId = CInt(r("rttid")), .No = CInt(r("no")),
+                                               .Name = CStr(r("name")), .AttchExpr = CStr(r("expr")), .AttchType = CType(CInt(r("atype")), ESCore.CESEnum_AttchFldType)})
+                       Next
+                       Return tab
+                   End Function, Nothing)
     End Function
 End Class

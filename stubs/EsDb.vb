@@ -108,6 +108,22 @@ Public MustInherit Class ESRepoBase
         ErrDescription = ""
     End Sub
 
+    ''' <summary>
+    ''' Runs work on an open connection of the connected database; a failure is recorded in
+    ''' ErrNumber/ErrDescription and gives failValue.
+    ''' </summary>
+    Protected Function Run(Of T)(work As Func(Of SqliteConnection, T), failValue As T) As T
+        ClearError()
+        Try
+            Using cn = Open(m_Conn)
+                Return work(cn)
+            End Using
+        Catch ex As Exception
+            Fail(-1, ex.Message.Replace(vbCrLf, " "))
+            Return failValue
+        End Try
+    End Function
+
     Protected Function Fail(number As Integer, description As String) As Boolean
         ErrNumber = number
         ErrDescription = description

@@ -87,62 +87,53 @@ Public Class ESStd2dBarCodeRepo
     Private Const Cols As String = "name, codetype, partnum, splitchars, logoname, logopath, othercandesign, purebarcode, textstyle, eclevel, protectivestrip, builtin, weburl, classid, creuid, creuname, upduid, upduname"
 
     Public Function GetOne(id As Integer) As ESStd2dBarCode
-        ClearError()
-        Try
-            Using cn = EsDb.Open(m_Conn)
-                Dim t = EsDb.Query(cn, "SELECT id, " & Cols & " FROM es_2dbarcodes WHERE id=@p0", id)
-                If t.Rows.Count = 0 Then
-                    Fail(-1, "Barcode model " & id & " not found.")
-                    Return Nothing
-                End If
-                Dim r = t.Rows(0)
-                Dim s = Function(c As String) If(IsDBNull(r(c)), "", CStr(r(c)))
-                Dim item As New ESStd2dBarCode With {
-                    .Id = id, .Name = s("name"), .CodeType = CInt(r("codetype")), .PartNum = CInt(r("partnum")), .SplitChars = s("splitchars"),
-                    .LogoName = s("logoname"), .LogoPath = s("logopath"), .OtherCanDesign = CBool(r("othercandesign")), .PureBarcode = CBool(r("purebarcode")),
-                    .TextStyle = s("textstyle"), .ErrorCorrectionLevel = CInt(r("eclevel")), .ProtectiveStrip = CBool(r("protectivestrip")),
-                    .BuiltIn = CBool(r("builtin")), .WebUrl = s("weburl"), .ClassId = CInt(r("classid")),
-                    .CreUid = CInt(r("creuid")), .CreUName = s("creuname"), .UpdUid = CInt(r("upduid")), .UpdUName = s("upduname")}
-                For Each p As DataRow In EsDb.Query(cn, "SELECT id, no, name FROM es_2dbarcodeparts WHERE modelid=@p0 ORDER BY no", id).Rows
-                    item.Parts.Add(New CESType_2dBarCodePart With {.PartId = CInt(p("id")), .No = CInt(p("no")), .PartName = CStr(p("name"))})
-                Next
-                Return item
-            End Using
-        Catch ex As Exception
-            Fail(-1, ex.Message)
-            Return Nothing
-        End Try
+        Return Run(Function(cn)
+                       Dim t = EsDb.Query(cn, "SELECT id, " & Cols & " FROM es_2dbarcodes WHERE id=@p0", id)
+                       If t.Rows.Count = 0 Then
+                           Fail(-1, "Barcode model " & id & " not found.")
+                           Return Nothing
+                       End If
+                       Dim r = t.Rows(0)
+                       Dim s = Function(c As String) If(IsDBNull(r(c)), "", CStr(r(c)))
+                       Dim item As New ESStd2dBarCode With {
+                           .Id = id, .Name = s("name"), .CodeType = CInt(r("codetype")), .PartNum = CInt(r("partnum")), .SplitChars = s("splitchars"),
+                           .LogoName = s("logoname"), .LogoPath = s("logopath"), .OtherCanDesign = CBool(r("othercandesign")), .PureBarcode = CBool(r("purebarcode")),
+                           .TextStyle = s("textstyle"), .ErrorCorrectionLevel = CInt(r("eclevel")), .ProtectiveStrip = CBool(r("protectivestrip")),
+                           .BuiltIn = CBool(r("builtin")), .WebUrl = s("weburl"), .ClassId = CInt(r("classid")),
+                           .CreUid = CInt(r("creuid")), .CreUName = s("creuname"), .UpdUid = CInt(r("upduid")), .UpdUName = s("upduname")}
+                       For Each p As DataRow In EsDb.Query(cn, "SELECT id, no, name FROM es_2dbarcodeparts WHERE modelid=@p0 ORDER BY no", id).Rows
+                           item.Parts.Add(New CESType_2dBarCodePart With {.PartId = CInt(p("id")), .No = CInt(p("no")), .PartName = CStr(p("name"))})
+                       Next
+                       Return item
+                   End Function, Nothing)
     End Function
 
     ''' <summary>A new model (Id 0) is inserted and gets its Id; parts keep their ids, new ones get one, dropped ones are deleted.</summary>
     Public Function Save(item As ESStd2dBarCode) As Boolean
-        ClearError()
-        Try
-            Using cn = EsDb.Open(m_Conn), tr = cn.BeginTransaction()
-                Dim v() As Object = {item.Name, item.CodeType, item.PartNum, item.SplitChars, item.LogoName, item.LogoPath, item.OtherCanDesign,
-                                     item.PureBarcode, item.TextStyle, item.ErrorCorrectionLevel, item.ProtectiveStrip, item.BuiltIn, item.WebUrl,
-                                     item.ClassId, item.CreUid, item.CreUName, item.UpdUid, item.UpdUName, item.Id}
-                If item.Id = 0 Then
-                    EsDb.Exec(cn, "INSERT INTO es_2dbarcodes(" & Cols & ") VALUES(" & String.Join(",", Enumerable.Range(0, 18).Select(Function(i) "@p" & i)) & ")", v)
-                    item.Id = EsDb.LastId(cn)
-                Else
-                    Dim sets = String.Join(",", Cols.Split(","c).Select(Function(c, i) c.Trim() & "=@p" & i))
-                    If EsDb.Exec(cn, "UPDATE es_2dbarcodes SET " & sets & " WHERE id=@p18", v) = 0 Then Return Fail(-1, "Barcode model " & item.Id & " not found.")
-                End If
-                Dim kept As New List(Of String)
-                For Each p In item.Parts
-                    If p.PartId = 0 OrElse EsDb.Exec(cn, "UPDATE es_2dbarcodeparts SET no=@p1, name=@p2 WHERE id=@p0 AND modelid=@p3", p.PartId, p.No, p.PartName, item.Id) = 0 Then
-                        EsDb.Exec(cn, "INSERT INTO es_2dbarcodeparts(modelid, no, name) VALUES(@p0,@p1,@p2)", item.Id, p.No, p.PartName)
-                        p.PartId = EsDb.LastId(cn)
-                    End If
-                    kept.Add(CStr(p.PartId))
-                Next
-                EsDb.Exec(cn, "DELETE FROM es_2dbarcodeparts WHERE modelid=@p0 AND ','||@p1||',' NOT LIKE '%,'||id||',%'", item.Id, String.Join(",", kept))
-                tr.Commit()
-            End Using
-            Return True
-        Catch ex As Exception
-            Return Fail(-1, ex.Message)
-        End Try
+        Return Run(Function(cn)
+                       Using tr = cn.BeginTransaction()
+                           Dim v() As Object = {item.Name, item.CodeType, item.PartNum, item.SplitChars, item.LogoName, item.LogoPath, item.OtherCanDesign,
+                                                item.PureBarcode, item.TextStyle, item.ErrorCorrectionLevel, item.ProtectiveStrip, item.BuiltIn, item.WebUrl,
+                                                item.ClassId, item.CreUid, item.CreUName, item.UpdUid, item.UpdUName, item.Id}
+                           If item.Id = 0 Then
+                               EsDb.Exec(cn, "INSERT INTO es_2dbarcodes(" & Cols & ") VALUES(" & String.Join(",", Enumerable.Range(0, 18).Select(Function(i) "@p" & i)) & ")", v)
+                               item.Id = EsDb.LastId(cn)
+                           Else
+                               Dim sets = String.Join(",", Cols.Split(","c).Select(Function(c, i) c.Trim() & "=@p" & i))
+                               If EsDb.Exec(cn, "UPDATE es_2dbarcodes SET " & sets & " WHERE id=@p18", v) = 0 Then Return Fail(-1, "Barcode model " & item.Id & " not found.")
+                           End If
+                           Dim kept As New List(Of String)
+                           For Each p In item.Parts
+                               If p.PartId = 0 OrElse EsDb.Exec(cn, "UPDATE es_2dbarcodeparts SET no=@p1, name=@p2 WHERE id=@p0 AND modelid=@p3", p.PartId, p.No, p.PartName, item.Id) = 0 Then
+                                   EsDb.Exec(cn, "INSERT INTO es_2dbarcodeparts(modelid, no, name) VALUES(@p0,@p1,@p2)", item.Id, p.No, p.PartName)
+                                   p.PartId = EsDb.LastId(cn)
+                               End If
+                               kept.Add(CStr(p.PartId))
+                           Next
+                           EsDb.Exec(cn, "DELETE FROM es_2dbarcodeparts WHERE modelid=@p0 AND ','||@p1||',' NOT LIKE '%,'||id||',%'", item.Id, String.Join(",", kept))
+                           tr.Commit()
+                           Return True
+                       End Using
+                   End Function, False)
     End Function
 End Class

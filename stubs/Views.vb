@@ -209,17 +209,11 @@ Public Class ESDBViewRepo
     Inherits ESRepoBase
 
     Public Function GetOne(id As Integer) As ESDBView
-        ClearError()
-        Try
-            Using cn = EsDb.Open(m_Conn)
-                Dim v = ESViewStore.Read(cn, id)
-                If v Is Nothing Then Fail(-1, "View " & id & " not found.")
-                Return v
-            End Using
-        Catch ex As Exception
-            Fail(-1, ex.Message)
-            Return Nothing
-        End Try
+        Return Run(Function(cn)
+                       Dim v = ESViewStore.Read(cn, id)
+                       If v Is Nothing Then Fail(-1, "View " & id & " not found.")
+                       Return v
+                   End Function, Nothing)
     End Function
 
     ''' <summary>The id of the view with that name (ignoring case), 0 when there is none.</summary>
@@ -246,15 +240,10 @@ Public Class ESDBViewRepo
 
     ''' <summary>Stores a copy of the view under a new name; the view itself is left as it is.</summary>
     Public Function CopyNew(view As ESDBView, newName As String) As Boolean
-        ClearError()
-        Try
-            Using cn = EsDb.Open(m_Conn)
-                ESViewStore.Write(cn, view, 0, newName)
-            End Using
-            Return True
-        Catch ex As Exception
-            Return Fail(-1, ex.Message)
-        End Try
+        Return Run(Function(cn)
+                       ESViewStore.Write(cn, view, 0, newName)
+                       Return True
+                   End Function, False)
     End Function
 End Class
 
@@ -264,14 +253,9 @@ Public Class cESM
 
     ''' <summary>A new view (Id 0) is inserted and gets its Id; an existing one is replaced.</summary>
     Public Function SaveView(view As ESDBView) As Boolean
-        ClearError()
-        Try
-            Using cn = EsDb.Open(m_Conn)
-                view.Id = ESViewStore.Write(cn, view, view.Id, view.Name)
-            End Using
-            Return True
-        Catch ex As Exception
-            Return Fail(-1, ex.Message)
-        End Try
+        Return Run(Function(cn)
+                       view.Id = ESViewStore.Write(cn, view, view.Id, view.Name)
+                       Return True
+                   End Function, False)
     End Function
 End Class
