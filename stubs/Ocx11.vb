@@ -310,13 +310,42 @@ Namespace Ocx11
             MoveRow(row, row + 1)
         End Sub
 
+        ''' <summary>
+        ''' Moves a row and the selection with it. SelectionChanged is raised once the caller's
+        ''' work is done, so that grids moved together in one handler stay in step.
+        ''' </summary>
         Private Sub MoveRow(fromRow As Integer, toRow As Integer)
-            Dim r = Rows(fromRow)
             Dim col = If(CurrentCell Is Nothing, 0, CurrentCell.ColumnIndex)
-            Rows.RemoveAt(fromRow)
-            Rows.Insert(toRow, r)
-            SelectedRow(toRow)
-            If Columns(col).Visible Then CurrentCell = Rows(toRow).Cells(col)
+            m_Moving = True
+            Try
+                EndEdit()
+                Dim a = Rows(fromRow), b = Rows(toRow)
+                For c As Integer = 0 To ColumnCount - 1
+                    Dim v = a.Cells(c).Value, t = a.Cells(c).Tag
+                    a.Cells(c).Value = b.Cells(c).Value
+                    a.Cells(c).Tag = b.Cells(c).Tag
+                    b.Cells(c).Value = v
+                    b.Cells(c).Tag = t
+                Next
+                Dim rt = a.Tag
+                a.Tag = b.Tag
+                b.Tag = rt
+                SelectedRow(toRow)
+                If Columns(col).Visible Then CurrentCell = Rows(toRow).Cells(col)
+            Finally
+                m_Moving = False
+            End Try
+            If IsHandleCreated Then BeginInvoke(New Action(AddressOf RaiseSelectionChanged)) Else RaiseSelectionChanged()
+        End Sub
+
+        Private m_Moving As Boolean
+
+        Private Sub RaiseSelectionChanged()
+            MyBase.OnSelectionChanged(EventArgs.Empty)
+        End Sub
+
+        Protected Overrides Sub OnSelectionChanged(e As EventArgs)
+            If Not m_Moving Then MyBase.OnSelectionChanged(e)
         End Sub
 
         ''' <summary>Shows a table: its columns become data columns.</summary>

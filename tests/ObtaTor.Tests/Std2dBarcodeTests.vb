@@ -199,4 +199,18 @@ Public Class Std2dBarcodeTests
             Assert.Equal({False, False, False, True}, encoded)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub MovingAPartMovesItInAllThreeGrids()
+        Using db As New TestDb()
+            Dim order As String() = Nothing
+            Run(Sub(f)
+                    SetParts(f, "|", "A", "B", "C")
+                    Ui.Find(Of MyGrid)(f, "grd").SelectedRow(2)
+                    Ui.Click(f, "btnMoveUp")
+                    order = {Cells(f, "grd", 1), Cells(f, "grdContent", 1), Cells(f, "grdContentOnPageDecoder", 1)}
+                End Sub)
+            Assert.Equal({"A;C;B", "A;C;B", "A;C;B"}, order)
+        End Using
+    End Sub
 End Class
