@@ -44,8 +44,12 @@ Public Class Std2dBarcodeTests
         Return String.Join(";", Enumerable.Range(0, g.RowCount).Select(Function(r) g.Text(r, col)))
     End Function
 
-    ''' <summary>Answers the next file dialog (Mono's own form) with a path, as a user types it and presses Enter.</summary>
+    ''' <summary>
+    ''' Answers the next file dialog (Mono's own form) with a path, as a user types it and presses
+    ''' Enter. The dialog starts in the last folder used, else on the desktop, which must exist.
+    ''' </summary>
     Private Shared Sub AnswerFileDialog(path As String)
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
         Dim started As Date = Now
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
