@@ -4,7 +4,7 @@ Public Class FrmPubInput
 
     Friend WithEvents lblPrompt As New Label With {.Name = "lblPrompt", .AutoSize = True, .Location = New Point(12, 12)}
     Friend WithEvents txtValue As New TextBox With {.Name = "txtValue", .Location = New Point(12, 36), .Size = New Size(320, 23), .Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right}
-    Friend WithEvents cmdOk As New Button With {.Name = "cmdOk", .Text = "确定", .Location = New Point(176, 72), .Anchor = AnchorStyles.Bottom Or AnchorStyles.Right}
+    Friend WithEvents cmdOk As New Button With {.Name = "cmdOk", .Text = "确定", .Location = New Point(176, 72), .Anchor = AnchorStyles.Bottom Or AnchorStyles.Right, .DialogResult = DialogResult.OK}
     Friend WithEvents cmdCancel As New Button With {.Name = "cmdCancel", .Text = "取消", .Location = New Point(257, 72), .Anchor = AnchorStyles.Bottom Or AnchorStyles.Right, .DialogResult = DialogResult.Cancel}
 
     Public Sub New()
@@ -23,9 +23,4 @@ Public Class FrmPubInput
         If ret = DialogResult.OK Then value = txtValue.Text.Trim()
         Return ret
     End Function
-
-    Private Sub cmdOk_Click(sender As Object, e As EventArgs) Handles cmdOk.Click
-        DialogResult = DialogResult.OK
-        Close()
-    End Sub
 End Class

@@ -13,7 +13,7 @@ Public Class frmDgn_SelectTable
     Friend WithEvents cmdAddJoin As New Button With {.Name = "cmdAddJoin", .Text = "添加", .Location = New Point(612, 11), .Size = New Size(60, 25)}
     Friend WithEvents lstJoin As New ListBox With {.Name = "lstJoin", .IntegralHeight = False, .Location = New Point(204, 44), .Size = New Size(402, 238), .Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Bottom}
     Friend WithEvents cmdDelJoin As New Button With {.Name = "cmdDelJoin", .Text = "删除", .Location = New Point(612, 44), .Size = New Size(60, 25)}
-    Friend WithEvents cmdOk As New Button With {.Name = "cmdOk", .Text = "确定", .Location = New Point(516, 292), .Anchor = AnchorStyles.Bottom Or AnchorStyles.Right}
+    Friend WithEvents cmdOk As New Button With {.Name = "cmdOk", .Text = "确定", .Location = New Point(516, 292), .Anchor = AnchorStyles.Bottom Or AnchorStyles.Right, .DialogResult = DialogResult.OK}
     Friend WithEvents cmdCancel As New Button With {.Name = "cmdCancel", .Text = "取消", .Location = New Point(597, 292), .Anchor = AnchorStyles.Bottom Or AnchorStyles.Right, .DialogResult = DialogResult.Cancel}
 
     ''' <summary>The join conditions as {left, op, right}.</summary>
@@ -120,10 +120,5 @@ Public Class frmDgn_SelectTable
         If lstJoin.SelectedIndex < 0 Then Return
         m_Joins.RemoveAt(lstJoin.SelectedIndex)
         ShowJoins()
-    End Sub
-
-    Private Sub cmdOk_Click(sender As Object, e As EventArgs) Handles cmdOk.Click
-        DialogResult = DialogResult.OK
-        Close()
     End Sub
 End Class
