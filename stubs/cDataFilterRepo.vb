@@ -14,7 +14,7 @@ Public Class cDataFilterRepo
                    End Function, "")
     End Function
 
-    ''' <summary>Stores a filter: a new one (dfId 0) gets its id in dfId, a known one is updated.</summary>
+    ''' <summary>Stores a filter: a new one (dfId 0) gets its id in dfId, a known one is updated; one that is gone fails.</summary>
     Public Function Save(ByRef dfId As Integer, rtId As String, tvType As Integer, userId As Integer, tId As Integer, dataType As Integer,
                          filter As String, filterDesc As String) As Boolean
         Dim id As Integer = dfId
@@ -23,8 +23,8 @@ Public Class cDataFilterRepo
                            EsDb.Exec(cn, "INSERT INTO es_filters(rtid, tvtype, userid, tid, datatype, filter, filterdesc) VALUES(@p0,@p1,@p2,@p3,@p4,@p5,@p6)",
                                      rtId, tvType, userId, tId, dataType, filter, filterDesc)
                            id = EsDb.LastId(cn)
-                       Else
-                           EsDb.Exec(cn, "UPDATE es_filters SET filter=@p1, filterdesc=@p2 WHERE dfid=@p0", id, filter, filterDesc)
+                       ElseIf EsDb.Exec(cn, "UPDATE es_filters SET filter=@p1, filterdesc=@p2 WHERE dfid=@p0", id, filter, filterDesc) = 0 Then
+                           Return Fail(-1, "Filter " & id & " not found.")
                        End If
                        Return True
                    End Function, False)

@@ -138,6 +138,31 @@ Public Class DataFilterTests
     End Sub
 
     <Fact>
+    Public Sub SavingALoadedFilterThatWasDeletedShowsItIsGone()
+        Using db = MakeDb()
+            Dim saved As New CESType_DataFilter With {.RtId = "12", .TvType = CesEnum_FilterType.CesTmp, .UserId = gx.sib.Id, .DataFilter = "<conds><cond f=""orders.qty"" op=""="" v=""1"" /></conds>", .FilterDesc = "x"}
+            Assert.True(CMControl.SaveFilter(saved))
+            Run("12", CESEnum_DataTvType.Tmp, "",
+                Sub(f)
+                    Ui.OnShown(Of frmDat_ManageFilters)(Sub(m)
+                                                             Ui.Find(Of ListBox)(m, "lstFilters").SelectedIndex = 0
+                                                             Ui.Click(m, "cmdOk")
+                                                         End Sub)
+                    Ui.Click(f, "btnManage")
+                    Ui.OnShown(Of frmDat_ManageFilters)(Sub(m)
+                                                             Ui.Find(Of ListBox)(m, "lstFilters").SelectedIndex = 0
+                                                             Ui.Click(m, "cmdDelete")
+                                                             Ui.Click(m, "cmdCancel")
+                                                         End Sub)
+                    Ui.Click(f, "btnManage")
+                    Ui.Click(f, "btnOk")
+                End Sub)
+            Assert.Equal(0L, db.Scalar("SELECT count(*) FROM es_filters"))
+            Assert.Equal("Filter " & saved.DfId & " not found. (-1)", db.Messages.Single())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FilterFoldersHideSaveAndManagement()
         Using db = MakeDb()
             Dim visible As Boolean() = Nothing
