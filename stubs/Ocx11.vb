@@ -299,13 +299,13 @@ Namespace Ocx11
         End Sub
 
         Public Sub UpRow(row As Integer)
-            If row < 0 Then row = CurrentRowIndex
+            If row < 0 Then row = If(SelectedRows.Count > 0, SelectedRows(0).Index, CurrentRowIndex)
             If row <= 0 Then Return
             MoveRow(row, row - 1)
         End Sub
 
         Public Sub DownRow(row As Integer)
-            If row < 0 Then row = CurrentRowIndex
+            If row < 0 Then row = If(SelectedRows.Count > 0, SelectedRows(0).Index, CurrentRowIndex)
             If row < 0 OrElse row >= RowCount - 1 Then Return
             MoveRow(row, row + 1)
         End Sub

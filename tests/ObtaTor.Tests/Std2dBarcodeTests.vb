@@ -74,12 +74,7 @@ Public Class Std2dBarcodeTests
         Using db As New TestDb()
             Dim name As String = ""
             Assert.True(Run(Sub(f)
-                                Ui.OnShown(Of frmDgn_SelectViewClass)(Sub(c)
-                                                                          Ui.SetText(c, "txtNewName", "Labels")
-                                                                          Ui.Click(c, "cmdAdd")
-                                                                          Ui.Click(c, "cmdOk")
-                                                                      End Sub)
-                                Ui.Click(f, "btnSelectStdClass")
+                                Ui.PickNewClass(f, "btnSelectStdClass", "Labels")
                                 Ui.SetText(f, "txtName", " Goods label ")
                                 SetParts(f, "|", "Code", "Batch", "Date")
                                 Ui.OnShown(Of frmPub_SelSymbol)(Sub(s)
@@ -210,7 +205,11 @@ Public Class Std2dBarcodeTests
             Dim order As String() = Nothing
             Run(Sub(f)
                     SetParts(f, "|", "A", "B", "C")
-                    Ui.Find(Of MyGrid)(f, "grd").SelectedRow(2)
+                    ' A row-header click selects the row but leaves the current cell where it was.
+                    Dim g = Ui.Find(Of MyGrid)(f, "grd")
+                    g.CurrentCell = g.Rows(0).Cells(0)
+                    g.ClearSelection()
+                    g.Rows(2).Selected = True
                     Ui.Click(f, "btnMoveUp")
                     order = {Cells(f, "grd", 1), Cells(f, "grdContent", 1), Cells(f, "grdContentOnPageDecoder", 1)}
                 End Sub)

@@ -30,6 +30,16 @@ Public Module Ui
         Find(Of Button)(parent, name).PerformClick()
     End Sub
 
+    ''' <summary>The class picker through the given button: adds a class of that name and takes it.</summary>
+    Public Sub PickNewClass(f As Form, button As String, className As String)
+        OnShown(Of frmDgn_SelectViewClass)(Sub(c)
+                                               SetText(c, "txtNewName", className)
+                                               Click(c, "cmdAdd")
+                                               Click(c, "cmdOk")
+                                           End Sub)
+        Click(f, button)
+    End Sub
+
     Public Sub SetText(parent As Control, name As String, text As String)
         Find(Of Control)(parent, name).Text = text
     End Sub
