@@ -399,6 +399,7 @@ Err_Handle:
                 mSelFilter = ""
                 m_RptView.Filter = ""
                 mSelExps = ""
+                m_RptView.Fields.Clear()
             End If
             m_cnViewJoinCond = ""
             If m_RptView.JoinCond <> "" Then
@@ -748,6 +749,8 @@ err:
             acls = ""
             With m_RptView
                 .DefineType = CType(Me.cboDirectSql.SelectedIndex, CESEnum_ViewDefineType)
+                .Remark = txtRemark.Text
+                .ClassId = Me.m_mid
                 If .DefineType = CESEnum_ViewDefineType.CESEnum_ViewDefineType_Easy Then
                     .Description = txtDesc.Text
                     .SelectStmt = ""

@@ -101,12 +101,7 @@ Public Class ViewDesignTests
                                      NextExp("orders.qty > 1")
                                      Ui.Click(f, "cmdFilter")
                                      PickFields(f, "orders.id", "orders.qty", "customers.id", "customers.city")
-                                     Ui.OnShown(Of frmDgn_SelectViewClass)(Sub(c)
-                                                                               Ui.SetText(c, "txtNewName", "Sales")
-                                                                               Ui.Click(c, "cmdAdd")
-                                                                               Ui.Click(c, "cmdOk")
-                                                                           End Sub)
-                                     Ui.Click(f, "btnSelectClass")
+                                     Ui.PickNewClass(f, "btnSelectClass", "Sales")
                                      Dim acl = Grid(f, "grdAcl")
                                      Assert.Equal({"wang|" & db.Scalar("SELECT id FROM es_users WHERE name='wang'"), "zhang|" & db.Scalar("SELECT id FROM es_users WHERE name='zhang'")}, Rows(acl))
                                      acl.set_Checked(1, True)
@@ -173,6 +168,24 @@ Public Class ViewDesignTests
             Assert.Equal("", v.JoinCond)
             Assert.Equal({"qty"}, v.Fields.Select(Function(x) x.Name).ToArray())
             Assert.Equal("数据源:<orders>" & vbCrLf & "筛选条件:<orders.qty > 1 OR orders.price < 5>" & vbCrLf & "结果数据:" & vbCrLf & "<qty=orders.qty>", desc)
+            Assert.Empty(db.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemovingEveryTableDropsTheFields()
+        Using db = MakeDb()
+            Dim id As Integer = 0
+            Design(id, Sub(f)
+                           Ui.SetText(f, "txtName", "swap")
+                           PickTables(f, "cmdSelTable", {"customers"})
+                           PickFields(f, "customers.city")
+                           PickTables(f, "cmdSelTable", {})
+                           PickTables(f, "cmdSelTable", {"orders"})
+                           PickFields(f, "orders.qty")
+                           Ui.Click(f, "cmdOK")
+                       End Sub)
+            Assert.Equal({"qty=orders.qty"}, Repo().GetOne(id).Fields.Select(Function(x) x.Name & "=" & x.Expr).ToArray())
             Assert.Empty(db.Messages)
         End Using
     End Sub
@@ -368,13 +381,18 @@ Public Class ViewDesignTests
                                      Ui.Click(f, "cmdSaveAs")
                                      Assert.True(f.Visible)
                                      Ui.SetText(f, "txtSql", "SELECT city, customer FROM customers")
+                                     Ui.SetText(f, "txtRemark", "by city")
+                                     Ui.PickNewClass(f, "btnSelectClass", "Copies")
                                      saveAs("bycity copy")
                                      Ui.Click(f, "cmdSaveAs")
                                  End Sub)
             Assert.Equal(DialogResult.OK, ret)
             Assert.Contains("视图名称 BYCITY 已存在", db.Messages.Single())
             Dim copyId = CInt(db.Scalar("SELECT id FROM es_views WHERE name='bycity copy'"))
-            Assert.Equal("SELECT city, customer FROM customers", Repo().GetOne(copyId).SelectStmt)
+            Dim copy = Repo().GetOne(copyId)
+            Assert.Equal("SELECT city, customer FROM customers", copy.SelectStmt)
+            Assert.Equal("by city", copy.Remark)
+            Assert.Equal("Copies", db.Scalar("SELECT name FROM es_classes WHERE id=@p0", copy.ClassId))
             Assert.Equal("SELECT city FROM customers", Repo().GetOne(id).SelectStmt)
         End Using
     End Sub
