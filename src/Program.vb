@@ -35,7 +35,13 @@ Public Module Program
             Return 1
         End If
         Dim fld As ESCore.ESAttchField = Nothing
-        If args.Length > 2 Then fld = tab.AttchFields.Find(Function(f) f.Id = CInt(args(2)))
+        If args.Length > 2 Then
+            fld = tab.AttchFields.Find(Function(f) f.Id = CInt(args(2)))
+            If fld Is Nothing Then
+                Console.Error.WriteLine("Field " & args(2) & " not found.")
+                Return 1
+            End If
+        End If
         Using frm As New frmDgn_AttchFldCompute
             Dim ret = frm.ShowAndReturn(tab, fld)
             Dim saved = If(fld, tab.AttchFields.LastOrDefault())
