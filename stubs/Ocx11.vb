@@ -290,8 +290,17 @@ Namespace Ocx11
             Next
         End Sub
 
+        ''' <summary>The row last set by SelectedRow; Mono moves the current cell to row 0 when the handle is created.</summary>
+        Private m_SelectedRow As Integer = -1
+
+        Protected Overrides Sub OnHandleCreated(e As EventArgs)
+            MyBase.OnHandleCreated(e)
+            SelectedRow(m_SelectedRow)
+        End Sub
+
         Public Sub SelectedRow(row As Integer)
             If row < 0 OrElse row >= RowCount Then Return
+            m_SelectedRow = row
             ClearSelection()
             Rows(row).Selected = True
             Dim c = Columns.Cast(Of DataGridViewColumn)().FirstOrDefault(Function(x) x.Visible)

@@ -216,4 +216,27 @@ Public Class Std2dBarcodeTests
             Assert.Equal({"A;C;B", "A;C;B", "A;C;B"}, order)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub TestGridsKeepThePartWhenTheirTabsAreFirstShown()
+        Using db As New TestDb()
+            Dim order As String() = Nothing
+            Run(Sub(f)
+                    SetParts(f, "|", "A", "B", "C")
+                    Dim g = Ui.Find(Of MyGrid)(f, "grd")
+                    g.ClearSelection()
+                    g.Rows(2).Selected = True
+                    Ui.Click(f, "btnMoveUp")
+                    Application.DoEvents()
+                    Dim tabs = Ui.Find(Of TabControl)(f, "tabCtrlMain")
+                    For Each i In {1, 2, 0}
+                        tabs.SelectedIndex = i
+                        Application.DoEvents()
+                    Next
+                    Ui.Click(f, "btnMoveUp")
+                    order = {Cells(f, "grd", 1), Cells(f, "grdContent", 1), Cells(f, "grdContentOnPageDecoder", 1)}
+                End Sub)
+            Assert.Equal({"C;A;B", "C;A;B", "C;A;B"}, order)
+        End Using
+    End Sub
 End Class
