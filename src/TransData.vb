@@ -107,7 +107,7 @@ Public Class TransData
                 Else
                     ' Dates are stored as "General Date" text, with a trailing midnight time
                     ' cut off in either the " 0:00:00" or the "00.00.00" form. A non-date
-                    ' value in a date column becomes "".
+                    ' value in a date column becomes "", or DBNull where the column is DateTime.
                     If vgColIdx.Contains(i) Then
                         If IsDate(vP) Then
                             vP = Format(vP, "General Date")
@@ -116,8 +116,10 @@ Public Class TransData
                             ElseIf vP.ToString.EndsWith("00.00.00") Then
                                 vP = vP.ToString.Replace("00.00.00", "")
                             End If
-                        Else
+                        ElseIf dt.Columns(i).DataType Is GetType(System.String) Then
                             vP = ""
+                        Else
+                            vP = DBNull.Value
                         End If
                     End If
                 End If
@@ -369,7 +371,7 @@ Public Class TransData
                 If IsDBNull(fldVaue) Then
                     'Nothing
                 Else
-                    ' Unlike TransRs, here a non-date value becomes DBNull and the time part
+                    ' Unlike TransRs, here a non-date value always becomes DBNull and the time part
                     ' is kept.
                     If vgColIdx.Contains(i) Then
                         If IsDate(fldVaue) Then

@@ -70,7 +70,14 @@ Namespace CLDBCommon
                 Next
                 While rd.Read()
                     Dim vals(rd.FieldCount - 1) As Object
-                    rd.GetValues(vals)
+                    For i As Integer = 0 To rd.FieldCount - 1
+                        ' A date column may hold text that is not a date: it is handed on as stored.
+                        Try
+                            vals(i) = rd.GetValue(i)
+                        Catch ex As FormatException
+                            vals(i) = rd.GetString(i)
+                        End Try
+                    Next
                     m_Rows.Add(vals)
                 End While
             End Using

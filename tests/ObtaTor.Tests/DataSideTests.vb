@@ -6,7 +6,7 @@ Public Class TransDataTests
     Public Sub TransRs_TypesDatesNumbersAndText()
         Using db As New TestDb()
             db.Exec("CREATE TABLE goods(id INTEGER, price NUMERIC(10,2), made DATETIME, name TEXT)")
-            db.Exec("INSERT INTO goods VALUES(1, 2.5, '2024-03-05 00:00:00', 'pen'), (2, NULL, '2024-03-06 08:30:00', 'ink')")
+            db.Exec("INSERT INTO goods VALUES(1, 2.5, '2024-03-05 00:00:00', 'pen'), (2, NULL, '2024-03-06 08:30:00', 'ink'), (3, 1, 'soon', 'nib')")
             Dim dt = TransData.TransRs(New ESRecordset(db.ConnectionString, "SELECT * FROM goods ORDER BY id"))
             Assert.Equal(GetType(Integer), dt.Columns("id").DataType)
             Assert.Equal(GetType(Decimal), dt.Columns("price").DataType)
@@ -18,6 +18,7 @@ Public Class TransDataTests
             Assert.Equal(#3/6/2024 8:30:00 AM#, dt.Rows(1)("made"))
             Assert.True(IsDBNull(dt.Rows(1)("price")))
             Assert.Equal("ink", dt.Rows(1)("name"))
+            Assert.True(IsDBNull(dt.Rows(2)("made")))
         End Using
     End Sub
 
