@@ -297,11 +297,17 @@ Public Structure dataGridHeader
                 Case "_saveRetData"
                     If xSl Then saveRetData = n
                     isKeyCol = True
+                Case "_procState"
+                    If xSl Then procState = n
+                    isKeyCol = True
                 Case "FillDate"
                     isKeyCol = True
                 Case "LstFillDate"
                     isKeyCol = True
                 Case "PrintTime"
+                    isKeyCol = True
+                Case "_todoUserCanDel"
+                    If xSl Then todoUserCanDel = n
                     isKeyCol = True
                 Case Else
                     If InStr(1, "," & sVc & ",", "," & tbl.Columns(n - 1).ColumnName & ",", vbTextCompare) > 0 Then

@@ -94,14 +94,16 @@ Public Class DataGridHeaderTests
             Assert.Equal(1, h.rcId)
             Assert.Equal(3, h.Rn)
             Dim tbl As New DataTable
-            For Each n In {"x", "_tId", "_rcId"}
+            For Each n In {"x", "_tId", "_rcId", "_procState", "_todoUserCanDel"}
                 tbl.Columns.Add(n)
             Next
             Dim h2 As New dataGridHeader
-            Assert.Equal("2,3", h2.getMe(tbl, "", False))
+            Assert.Equal("2,3,4,5", h2.getMe(tbl, "", False))
             Assert.Equal(0, h2.tId)
-            Assert.Equal("1,2,3", h2.getMe(tbl, "x"))
+            Assert.Equal("1,2,3,4,5", h2.getMe(tbl, "x"))
             Assert.Equal(2, h2.tId)
+            Assert.Equal(4, h2.procState)
+            Assert.Equal(5, h2.todoUserCanDel)
         End Using
     End Sub
 End Class
