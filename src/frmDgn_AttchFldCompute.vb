@@ -100,8 +100,9 @@ Public Class frmDgn_AttchFldCompute
                 ' A new field is numbered after every existing field and attached field, e.g. 5
                 ' fields and 2 attached fields give 8.
                 m_RtFld.No = (m_Rt.Fields.Count + m_Rt.AttchFields.Count) + 1
-                m_Rt.AttchFields.Add(m_RtFld)
             End If
+            ' A refused name or a failed save puts the old name and formula back.
+            Dim oldName As String = m_RtFld.Name, oldExpr As String = m_RtFld.AttchExpr
 
             m_RtFld.Name = txtName.Text.Trim
             m_RtFld.AttchExpr = txtExpr.Text.Trim
@@ -111,6 +112,7 @@ Public Class frmDgn_AttchFldCompute
             If m_Rt.Fields.FindByNameOrAlias(m_RtFld.Name) IsNot Nothing OrElse _
                m_Rt.AttchFields.Exists(Function(AFld As ESAttchField) AFld.Name = m_RtFld.Name AndAlso AFld.Id <> m_RtFld.Id) Then
                 ErrorControl.EchoMsg(Lang.Format(Lang.Sug("R25673", "字段名 @ 在数据表 @ 上已定义成其他字段或者别名，请重新输入名称。"), m_RtFld.Name, m_Rt.Name))
+                m_RtFld.Name = oldName : m_RtFld.AttchExpr = oldExpr
                 Return
             End If
 
@@ -118,8 +120,11 @@ Public Class frmDgn_AttchFldCompute
             dbo.Connect(AppConfig.ConnectionString, "", "")
             If Not dbo.Save(m_RtFld) Then
                 ErrorControl.EchoError(dbo, 0)
+                m_RtFld.Name = oldName : m_RtFld.AttchExpr = oldExpr
                 Return
             End If
+            ' A new field joins the table's list only once it is saved.
+            If Not m_Rt.AttchFields.Contains(m_RtFld) Then m_Rt.AttchFields.Add(m_RtFld)
 
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()

@@ -53,14 +53,18 @@ Public Class AttchFldComputeTests
             Assert.Equal("amount", edited.Name)
             Assert.Equal("orders.qty * orders.price", edited.AttchExpr)
             Assert.Empty(db.Messages)
+            Assert.Equal(DialogResult.Cancel, Run(tab, tab.AttchFields(0), "qty", Nothing))
+            Assert.Equal("amount", tab.AttchFields(0).Name)
         End Using
     End Sub
 
     <Fact>
     Public Sub RefusedNamesAndFormulaSaveNothing()
         Using db = MakeDb()
-            Assert.Equal(DialogResult.Cancel, Run(Load(), Nothing, "QTY", "orders.qty + 1"))
+            Dim tab = Load()
+            Assert.Equal(DialogResult.Cancel, Run(tab, Nothing, "QTY", "orders.qty + 1"))
             Assert.Contains("QTY", db.Messages.Last())
+            Assert.Empty(tab.AttchFields)
             Assert.Equal(DialogResult.Cancel, Run(Load(), Nothing, "  ", "orders.qty + 1"))
             Assert.Equal("请输入字段名", db.Messages.Last())
             Assert.Equal(DialogResult.Cancel, Run(Load(), Nothing, "1st", "orders.qty + 1"))
