@@ -186,6 +186,8 @@ Public Class frmAdm_Std2dBarcode
                 If mItem Is Nothing Then
                     cmdOk.Enabled = False
                     ErrorControl.EchoError(mRepo, 0)
+                    mItem = New ESStd2dBarCode
+                    Exit Sub
                 End If
                 ShowData()
             End If
@@ -741,7 +743,8 @@ Public Class frmAdm_Std2dBarcode
         path = SelectFileDlg(ext, path)
         If String.IsNullOrEmpty(path) Then Return
         If IsForbiddonUploadFile(path) Then
-            Throw New System.Exception("forbidden file")
+            ErrorControl.EchoMsg("forbidden file")
+            Return
         End If
         Try
             picLogo.LoadAsync(path)

@@ -141,6 +141,7 @@ L1:
                                              ByRef df As CESType_DataFilter) As Boolean
         Dim F As frmDat_ManageFilters = New frmDat_ManageFilters
         SelectFilterMain = (F.ShowAndReturn(rt, tp, tId, df) = Windows.Forms.DialogResult.OK)
+        F.Dispose()
         F = Nothing
 
     End Function
