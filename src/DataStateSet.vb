@@ -11,13 +11,13 @@ Public Class dataStateSet
     ''' DataKey.GetDataTvKey fills viewType, viewKey and filterCond. DataKey.GetDataFilterVal fills
     ''' viewType, viewKey and filterValue.
     ''' </summary>
-    Private m_Csk As String
-    Private m_Type As CESEnum_DataTvType
+    Private m_ViewKey As String
+    Private m_ViewType As CESEnum_DataTvType
     ''' <summary>
-    ''' filterCond is stored in m_ContainerId, which starts as "". So filterCond reads "" before any
+    ''' filterCond is stored in m_FilterCond, which starts as "". So filterCond reads "" before any
     ''' set, while viewKey starts as Nothing.
     ''' </summary>
-    Private m_ContainerId As String = ""
+    Private m_FilterCond As String = ""
 
     ''' <summary>
     ''' 设置或返回数据键，如果是分月，就是是年，月
@@ -27,10 +27,10 @@ Public Class dataStateSet
     ''' <remarks></remarks>
     Friend Property viewKey() As String
         Get
-            Return m_Csk
+            Return m_ViewKey
         End Get
         Set(ByVal Value As String)
-            m_Csk = Value
+            m_ViewKey = Value
         End Set
     End Property
     ''' <summary>
@@ -41,10 +41,10 @@ Public Class dataStateSet
     ''' <remarks></remarks>
     Friend Property viewType() As CESEnum_DataTvType
         Get
-            Return m_Type
+            Return m_ViewType
         End Get
         Set(ByVal Value As CESEnum_DataTvType)
-            m_Type = Value
+            m_ViewType = Value
         End Set
     End Property
 
@@ -56,10 +56,10 @@ Public Class dataStateSet
     ''' <remarks></remarks>
     Friend Property filterCond() As String
         Get
-            Return m_ContainerId
+            Return m_FilterCond
         End Get
         Set(ByVal Value As String)
-            m_ContainerId = Value
+            m_FilterCond = Value
         End Set
     End Property
 

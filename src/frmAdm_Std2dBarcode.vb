@@ -337,21 +337,21 @@ Public Class frmAdm_Std2dBarcode
             Return True
         End If
 
-        Dim ll2d As String = "", j As String
+        Dim partNames As String = "", partName As String
         ' This relies on txtPartNum_Leave having resized grd to this count before OK is clicked.
         For i As Integer = 0 To txtPartNum.Text - 1
-            j = grd.Text(i, enumColDefCommon.eName)
-            If PubFunc.ClearSpecChar(j) = "" Then
+            partName = grd.Text(i, enumColDefCommon.eName)
+            If PubFunc.ClearSpecChar(partName) = "" Then
                 tabCtrlMain.SelectedIndex = 0
                 ErrorControl.EchoMsg(ErrorControl.GetErrMsg(hd.sug("59526", "请输入第 @ 行的含义。59526"), (i + 1)))
                 Return False
 
-            ElseIf PubFunc.ItemExists(j, ll2d, ",") Then
+            ElseIf PubFunc.ItemExists(partName, partNames, ",") Then
                 tabCtrlMain.SelectedIndex = 0
-                ErrorControl.EchoMsg(ErrorControl.GetErrMsg(hd.sug("59527", "第 @ 行的含义 @ 重复了，请重新输入。59527"), (i + 1), j))
+                ErrorControl.EchoMsg(ErrorControl.GetErrMsg(hd.sug("59527", "第 @ 行的含义 @ 重复了，请重新输入。59527"), (i + 1), partName))
                 Return False
             End If
-            PubFunc.AppItemToList(j, ll2d, ",", False)
+            PubFunc.AppItemToList(partName, partNames, ",", False)
         Next
 
         Return True

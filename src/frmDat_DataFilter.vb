@@ -4,11 +4,11 @@ Public Class frmDat_DataFilter : Inherits BaseDialogForm
     Private m_rtId As String
     Private m_filter As String
     Private m_tId As Integer
-    Private m_CopyFilterTId As Integer
+    Private m_CopyFilterDfId As Integer
     Private m_CopyFilter As CESType_DataFilter = New CESType_DataFilter
     Private m_Tables As Object
     Private m_FT As CesEnum_FilterType
-    Private m_ZdYsql As String
+    Private m_TablesSql As String
 
     ''' <summary>
     ''' The caller's filter is overwritten only when the dialog closes with OK; on Cancel it keeps
@@ -65,7 +65,7 @@ Public Class frmDat_DataFilter : Inherits BaseDialogForm
         ' Filter folders cannot save or manage filters, so both buttons are hidden.
         btnOk.Visible = m_FT <> CesEnum_FilterType.CesPopList
         btnManage.Visible = m_FT <> CesEnum_FilterType.CesPopList
-        m_ZdYsql = DataFilterFunc.SelectTableArraysSql(m_Tables)
+        m_TablesSql = DataFilterFunc.SelectTableArraysSql(m_Tables)
 
         Me.UoDataFilter_Init(m_filter)
     End Sub
@@ -74,7 +74,7 @@ Public Class frmDat_DataFilter : Inherits BaseDialogForm
         ' Field names are mapped through the tables before Init, both on load and when a saved
         ' filter is loaded.
         filter = TransferFilterByTables(filter)
-        Me.UoDataFilter.Init(m_ZdYsql, filter, m_FT, SettingXmlHelper.GetDataFilterAdv(m_rtId))
+        Me.UoDataFilter.Init(m_TablesSql, filter, m_FT, SettingXmlHelper.GetDataFilterAdv(m_rtId))
     End Sub
     Private Function TransferFilterByTables(ByVal filter As String) As String
         TransferFilterByTables = filter
@@ -88,9 +88,9 @@ Public Class frmDat_DataFilter : Inherits BaseDialogForm
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOk.Click
         Dim df As String = ""
         Dim DftName As String = ""
-        On Error GoTo L1
+        On Error GoTo Err_Handle
         If Not Me.UoDataFilter.GetFilter(df, DftName) Then Exit Sub
-        ' An empty filter is raised as an error and reported by L1, so nothing is saved.
+        ' An empty filter is raised as an error and reported by Err_Handle, so nothing is saved.
         If df = "" Then Err.Raise(ESEnum_Error.err_FilterNoCriteria)
 
         m_CopyFilter.DataFilter = df
@@ -102,7 +102,7 @@ Public Class frmDat_DataFilter : Inherits BaseDialogForm
 
         '取消 3.4.0000 20170616 14_175_4
         '20161213 3.3.5000 14_185
-        If m_CopyFilterTId = 0 Then
+        If m_CopyFilterDfId = 0 Then
             ' Owner fields are set only while no filter has been saved or loaded; later saves keep
             ' them.
             With m_CopyFilter
@@ -118,21 +118,21 @@ Public Class frmDat_DataFilter : Inherits BaseDialogForm
 
         If CMControl.SaveFilter(m_CopyFilter) Then
             ' Remembering DfId stops the next save from resetting the owner fields.
-            m_CopyFilterTId = m_CopyFilter.DfId
+            m_CopyFilterDfId = m_CopyFilter.DfId
         End If
 
-L0:
+Err_Exit:
         Exit Sub
-L1:
+Err_Handle:
         ErrorControl.EchoError(Err.Number, Err.Description, Err.Source, True, 0)
-        Resume L0
+        Resume Err_Exit
     End Sub
 
     Private Sub btnMngFilter_Click(sender As Object, e As EventArgs) Handles btnManage.Click
         '访问数据库重新刷新值
         If Not SelectFilterMain(m_rtId, m_FT, m_tId, m_CopyFilter) Then Exit Sub
         ' The loaded filter becomes the one that later saves write to.
-        m_CopyFilterTId = m_CopyFilter.DfId
+        m_CopyFilterDfId = m_CopyFilter.DfId
 
         UoDataFilter_Init(m_CopyFilter.DataFilter)
     End Sub

@@ -470,14 +470,14 @@ err:
                 n1 = 0
                 Dim dtName As String
                 Dim v1 As String
-                Dim dt As ESDBField
+                Dim fld As ESDBField
                 dtName = "." & fn(n) & "."
                 n1 = m_RptView.Fields.Count - 1
                 ' The loop walks backwards so RemoveAt does not shift fields that are still to be
                 ' checked.
                 Do Until n1 < 0
-                    dt = m_RptView.Fields.Item(n1)
-                    v1 = "." & dt.Expr
+                    fld = m_RptView.Fields.Item(n1)
+                    v1 = "." & fld.Expr
                     ' The expression gets a leading dot so that a table name at its very start
                     ' still matches ".Name.". A name must be followed by a dot to match, so table
                     ' "Orders" removes "Orders.Amount" but not "Orders2.Amount". Option Compare
@@ -896,7 +896,7 @@ err:
 
     Private Sub btnDs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDs.Click
         Try
-            Dim frm As New frmDgn_SelectTable, idx As Integer, addStr As String, cols As String
+            Dim frm As New frmDgn_SelectTable, idx As Integer, removedTables As String, addedTables As String
 
             Dim DBTables As String = txtDs.Text
             Dim joinCond As String = ""
@@ -905,31 +905,31 @@ err:
             ' An empty or unchanged selection leaves the grids as they are.
             If DBTables = "" Or DBTables = txtDs.Text Then Exit Sub
             ' This is the set of tables removed from the selection (old minus new).
-            addStr = PubFunc.SetMinus(txtDs.Text, DBTables, ",")
+            removedTables = PubFunc.SetMinus(txtDs.Text, DBTables, ",")
             ' This is the set of tables newly added (new minus old).
-            cols = PubFunc.SetMinus(DBTables, txtDs.Text, ",")
+            addedTables = PubFunc.SetMinus(DBTables, txtDs.Text, ",")
 
-            If addStr <> "" Then
+            If removedTables <> "" Then
                 ' Both loops run backwards so RemoveAt does not skip the next entry.
                 For idx = grdFilter.RowCount - 1 To 0 Step -1
-                    If PubFunc.ItemExists(grdFilter.get_Text(idx, GrdFilterCol.Name), addStr, ",") Then
+                    If PubFunc.ItemExists(grdFilter.get_Text(idx, GrdFilterCol.Name), removedTables, ",") Then
                         grdFilter.Rows.RemoveAt(idx)
                     End If
                 Next
                 For idx = grdFields.ColumnCount - 1 To 0 Step -1
-                    If PubFunc.ItemExists(grdFields.Columns.Item(idx).Name, addStr, ",") Then
+                    If PubFunc.ItemExists(grdFields.Columns.Item(idx).Name, removedTables, ",") Then
                         grdFields.Columns.RemoveAt(idx)
                     End If
                 Next
                 ' When every previous table is gone, the existing rows have no valid content, so
                 ' they are cleared.
-                If addStr = txtDs.Text Then
+                If removedTables = txtDs.Text Then
                     grdFields.Rows.Clear()
                 End If
             End If
 
-            If cols <> "" Then
-                Dim apdCols() As String = cols.Split(","c)
+            If addedTables <> "" Then
+                Dim apdCols() As String = addedTables.Split(","c)
                 Dim i As Integer = grdFilter.RowCount
 
                 grdFilter.RowCount += apdCols.Length
@@ -945,7 +945,7 @@ err:
                     grdFields.Columns.Insert(ColIdx_Type, pop)
 
                 Next
-                SetTableDic(cols)
+                SetTableDic(addedTables)
             End If
 
 
