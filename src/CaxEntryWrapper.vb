@@ -39,7 +39,7 @@ Public Class CaxEntryWrapper
         Catch c As COMException
             err.SetError(c)
         Catch ex2 As Exception
-            err.SetError(-137, ex2.Message)
+            err.SetError(CesError.por_OtherApplicationsError, ex2.Message)
         End Try
     End Sub
     Public Shared Function GetAppVer(docType As CESEnum_CaxDocType) As String

@@ -91,7 +91,7 @@ Public Class DataKey
             sVi = Mid(sValue, 1, p - 1)
             sFilter = Mid(sValue, p + 1)
             saryValue = Split(sVi, ",")
-            saryFilterCond = Split(sFilter, "*#$%\\@")
+            saryFilterCond = Split(sFilter, treeNodeConst.cstSplit)
             vLen = UBound(saryValue) + 1
             For n = 0 To vLen - 1
                 sF = saryFilterCond(n) '条件

@@ -699,7 +699,7 @@ Public Class frmAdm_Std2dBarcode
         Dim nLen As Integer = Math.Min(grdContentOnPageDecoder.RowCount, arr.Length)
         If nLen < 1 Then Exit Sub
         For i As Integer = 0 To nLen - 1
-            grdContentOnPageDecoder.text(i, 2) = arr(i)
+            grdContentOnPageDecoder.text(i, enumColDefTestResult.eVal) = arr(i)
         Next
     End Sub
 

@@ -250,8 +250,8 @@ Err_Handle:
         Dim colidx As Integer
         For DsNo = 0 To Me.grdFilter.RowCount - 1
             t = New UnionDefineTab
-            t.Name = grdFilter.get_Text(DsNo, 1)
-            t.Filter = grdFilter.get_Text(DsNo, 2)
+            t.Name = grdFilter.get_Text(DsNo, GrdFilterCol.Name)
+            t.Filter = grdFilter.get_Text(DsNo, GrdFilterCol.Exp)
 
             ' Each table's field list is read down its own column, so every table gets one entry
             ' per result row. The entry is Nothing where that cell was never filled or was
@@ -961,7 +961,7 @@ err:
         Dim currow As Integer
         currow = grdFilter.CurrentRowIndex
         If currow < 0 Then Exit Sub
-        grdFilter.set_Text(currow, 2, "")
+        grdFilter.set_Text(currow, GrdFilterCol.Exp, "")
     End Sub
 
     Private Sub grdFilter_popup(ByVal eventSender As System.Object, ByVal eventArgs As Ocx11.BtnPopupEventArgs) Handles grdFilter.popup
@@ -975,7 +975,7 @@ err:
             fromDs = grdFilter.get_Text(currow, GrdFilterCol.Name)
             Dim frm As New frmDgn_Exp
             ' The filter is a Boolean expression over this row's table only.
-            If frm.ShowAndReturn(exp, False, Enum_ExpDataType.Enum_ExpDataType_Boolean, 3, Enum_ExpDataType.Enum_ExpDataType_Boolean, fromDs, "", R("R39941", "筛选条件"), False, 0, "", "", "", "", False) <> DialogResult.OK Then Exit Sub
+            If frm.ShowAndReturn(exp, False, Enum_ExpDataType.Enum_ExpDataType_Boolean, Enum_esExpUseFor.Enum_esExpUseFor_FilterCond, Enum_ExpDataType.Enum_ExpDataType_Boolean, fromDs, "", R("R39941", "筛选条件"), False, 0, "", "", "", "", False) <> DialogResult.OK Then Exit Sub
             grdFilter.set_Text(currow, GrdFilterCol.Exp, Trim(exp))
         Catch ex As Exception
             ErrorControl.EchoError(-1, ex.Message, Me.Text, True, 0)
@@ -1051,7 +1051,7 @@ err:
         Dim fmName As String
         fmName = ""
         ' An expression that fails verification is cleared from both the cell text and its Tag.
-        If Not expWrapper.Verify(5, v, estr, mulit, i) Then
+        If Not expWrapper.Verify(Enum_esExpUseFor.Enum_esExpUseFor_RepoFields, v, estr, mulit, i) Then
             grdFields.set_Text(row, col, "")
             SetGridFldExp(row, col, "")
             ErrorControl.EchoError(-1, expWrapper.ErrDescription, Me.Text, True, 0)
@@ -1109,7 +1109,7 @@ err:
 
             ' Table columns start at 1, so column col belongs to the table in grdFilter row col -
             ' 1.
-            fromDs = grdFilter.get_Text(col - 1, 1)
+            fromDs = grdFilter.get_Text(col - 1, GrdFilterCol.Name)
             exp = GetGridFldExp(currow, col)
             Dim BaseType As Enum_ExpDataType = Enum_ExpDataType.Enum_ExpDataType_Vary
             Dim frm As New frmDgn_Exp

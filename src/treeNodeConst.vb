@@ -1,5 +1,5 @@
 ''' <summary>
-''' GetDataTvKey splits DataFolder filter values on the same text as cstSplit.
+''' GetDataTvKey splits DataFolder filter values on cstSplit.
 ''' </summary>
 Public Class treeNodeConst
 
