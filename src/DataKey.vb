@@ -59,7 +59,7 @@ Public Class DataKey
                                      ByRef oDS As dataStateSet)
         Dim saryValue() As String, saryFilterCond() As String
         Dim n As Integer, p As Integer
-        Dim vN2 As CESEnum_DataTvType, vType As CESEnum_DataTvType
+        Dim vType As CESEnum_DataTvType
         Dim vLen As Integer
         Dim oSubNode As System.Xml.XmlElement
         Dim val As String, sVi As String, sF As String
@@ -69,7 +69,6 @@ Public Class DataKey
         ' With no "|", p stays 0 and the Left call below raises.
         p = InStrRev(sNodeKey, "|", , vbTextCompare)
 
-        vN2 = nType
         sF = Right(sNodeKey, Len(sNodeKey) - p)
         TvNodeKey.ParseKey(sF, vType, sValue)
         oDS.viewType = vType '视图类型
@@ -82,7 +81,7 @@ Public Class DataKey
         val = ""
         ' Everything before the last "|" holds the segments that supply the filter conditions.
         sF = Left(sNodeKey, p - 1)
-        If vN2 = CESEnum_DataTvType.DataFolder Then
+        If nType = CESEnum_DataTvType.DataFolder Then
             TvNodeKey.ParseKey(sF, vType, sValue)
             ' The decoded value must read "fields:values". The comma-separated items before ":" go
             ' into each cond's f attribute. The items after it, split on treeNodeConst.cstSplit,
@@ -215,7 +214,6 @@ Public Class DataKey
         oStateSet.viewType = vType
 
         Dim oFltRepo As cDataFilterRepo
-        p = 0
         p = InStr(1, okey, ":")
         ' All parsing above runs before On Error GoTo, so a key with no "|" or a non-numeric id
         ' raises to the caller instead of reaching ErrH.

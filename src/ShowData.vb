@@ -8,13 +8,10 @@ Public Class ShowData
     ''' </summary>
     Friend Shared Sub FillGrid(ByVal MyGrid1 As Ocx11.MyGrid, ByVal rs As CLDBCommon.IESRecordset, Optional ByVal KeyFields As String = "", Optional ByVal UnionFields As String = "", Optional ByVal SortOrder1 As SortOrder = SortOrder.None)
         Dim tb As DataTable
-        Dim Msg As String = String.Empty
 
         tb = TransData.TransRs(rs, "", Nothing, 0, 0)
 
-        Msg = Msg & vbCrLf & Now
         MyGrid1.SetDataSource(tb, KeyFields, UnionFields, SortOrder1, Nothing, True, Nothing)
-        Msg = Msg & vbCrLf & Now
         tb = Nothing
 
     End Sub

@@ -18,7 +18,6 @@ Public Class TransData
         If rs Is Nothing Then Return Nothing
 
         Dim row() As Object
-        Dim x As Int32
         Dim fieldType As CLDBCommon.ESDataTypes
         Dim fldCnt As Int32
         Dim dt As DataTable
@@ -89,11 +88,6 @@ Public Class TransData
 
         '1.2 add rows
 
-        Dim rows As Int32
-        rows = 0
-
-        x = 0
-
         ReDim row(fldCnt - 1)
 
         Do While Not rs.eof
@@ -128,10 +122,6 @@ Public Class TransData
             dt.Rows.Add(row)
 
             rs.MoveNext()
-
-            rows = rows + 1
-
-            x = 0
         Loop 'end of loop enum
 
         TransRs = dt

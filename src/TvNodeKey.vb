@@ -5,9 +5,7 @@ Public Class TvNodeKey
 	''' A key with no sub-key is just "N" and the id. For example, MakeKey(7) gives "N7".
 	''' </summary>
 	Friend Shared Function MakeKey(tbID As Int32) As String
-		Dim s As String
-		s = MakeKey(tbID, "")
-		Return s
+		Return MakeKey(tbID, "")
 	End Function
 
 	''' <summary>
@@ -15,7 +13,6 @@ Public Class TvNodeKey
 	''' "a_b") gives "N7_a_b".
 	''' </summary>
 	Friend Shared Function MakeKey(tbID As Int32, subKey As String) As String
-		Dim s As String
 		Dim ss As String
 
 		' 130803 只在ParseKey函数中，自行判断格式正确性，否则后面的报错提示信息没有用。
@@ -24,14 +21,11 @@ Public Class TvNodeKey
 		If subKey <> "" Then
 			ss = ss + "_" + subKey
 		End If
-		s = ss
-		Return s
+		Return ss
 	End Function
 
 	Friend Shared Function MakeKey(tbID As Int32, subKey As Int32) As String
-		Dim s As String
-		s = MakeKey(tbID, CStr(subKey))
-		Return s
+		Return MakeKey(tbID, CStr(subKey))
 	End Function
 
 	''' <summary>
@@ -111,7 +105,6 @@ Public Class TvNodeKey
 			txt = DataKey.GetDataTypeImgKey(eType)
 		End If
 
-		rKey = String.Empty
 		Dim tt As String = String.Empty
 		rKey = pKey
 		For i = 0 To sKeyS.Length - 1
@@ -145,7 +138,7 @@ Public Class TvNodeKey
 			End If
 
 			If (fullkey = selKey) Then
-				CType(tree, TreeView).SelectedNode = tree.GetNode(fullkey)
+				tree.SelectedNode = tree.GetNode(fullkey)
 			End If
 
 			rKey = fullkey

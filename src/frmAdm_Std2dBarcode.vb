@@ -47,9 +47,8 @@ Public Class frmAdm_Std2dBarcode
         ' A class id of 0 means no class, which is shown as a blank name.
         If mnClassId <> 0 Then
             Dim client = New ESStdClassRepo
-            Dim stditem = New ESStdClassItem
             client.Connect(gx.shy, "", "")
-            stditem = client.GetOne(mnClassId)
+            Dim stditem = client.GetOne(mnClassId)
             mstrClassFullName = stditem.FullName
         Else
             mstrClassFullName = ""
@@ -176,7 +175,7 @@ Public Class frmAdm_Std2dBarcode
                                              hd.sug("R59544", "中等(可遮25%)"),
                                              hd.sug("R59545", "低(可遮15%)"),
                                              hd.sug("R59546", "最低(可遮7%)")},
-                                             Integer.Parse(1))
+                                             1)
             ' For an Integer, Nothing is 0, so this is a new model. mItem stays the fresh instance
             ' and no data is shown.
             If mnItemId = Nothing Then

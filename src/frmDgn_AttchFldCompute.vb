@@ -17,13 +17,7 @@ Public Class frmDgn_AttchFldCompute
         m_Rt = rtTable
         m_RtFld = rtFld
 
-        Dim ret As System.Windows.Forms.DialogResult = Me.ShowDialog()
-
-        If ret = Windows.Forms.DialogResult.OK Then
-
-        End If
-
-        Return ret
+        Return Me.ShowDialog()
 
     End Function
 

@@ -39,7 +39,7 @@ Friend Class frmDgn_View
 
         ' A class id of 0 means no class, and the class text stays empty.
         If m_mid <> 0 Then
-            Dim vcRep As New ESViewClassRepo, vc As New ESViewClassItem
+            Dim vcRep As New ESViewClassRepo, vc As ESViewClassItem
             vcRep.Connect(gESServer, "", "")
             vc = vcRep.GetOne(m_mid)
             m_bidx = vc.FullName
@@ -462,12 +462,8 @@ err:
         If mSelExps <> "" Then
             Dim fn() As String
             fn = Split(vNames, ",")
-            Dim cnt_1 As Short
-            cnt_1 = fn.Length - 1
-
             Dim n1 As Short
-            For n As Short = 0 To cnt_1
-                n1 = 0
+            For n As Short = 0 To fn.Length - 1
                 Dim dtName As String
                 Dim v1 As String
                 Dim fld As ESDBField
@@ -630,7 +626,6 @@ err:
     Private Sub SetSelUsers()
         On Error GoTo err
         Dim users As ESUsers
-        users = New ESUsers
         users = getSelableUsers()
         If users.Count = 0 Then
             Exit Sub
@@ -748,7 +743,7 @@ err:
 
             acls = ""
             With m_RptView
-                .DefineType = CType(Me.cboDirectSql.SelectedIndex, CESEnum_ViewDefineType)
+                .DefineType = Me.cboDirectSql.SelectedIndex
                 .Remark = txtRemark.Text
                 .ClassId = Me.m_mid
                 If .DefineType = CESEnum_ViewDefineType.CESEnum_ViewDefineType_Easy Then
@@ -1153,7 +1148,7 @@ err:
                     grdFields.set_Text(row, idx, expName)
                 Else
                     Dim dtName As String, tbl As ESDBTable
-                    dtName = grdFilter.get_Text(CInt(idx - 1), GrdFilterCol.Name)
+                    dtName = grdFilter.get_Text(idx - 1, GrdFilterCol.Name)
 
                     tbl = m_mDicTables.Item(dtName)
 
