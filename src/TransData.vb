@@ -27,7 +27,7 @@ Public Class TransData
 
         fldCnt = rs.fieldCount
 
-        '1.1 create columns:
+        ' create columns:
         dt = New DataTable
 
         Dim maxDigit As Int32
@@ -86,7 +86,7 @@ Public Class TransData
             dt.Columns.Add(col)
         Next
 
-        '1.2 add rows
+        ' add rows
 
         ReDim row(fldCnt - 1)
 
@@ -189,7 +189,7 @@ Public Class TransData
             rcei = rcei + rcHH(rcIdV)
         Next
 
-        '1.1 create columns:
+        ' create columns:
         dt = New DataTable
 
         Dim maxDigit As Int32
@@ -307,7 +307,7 @@ Public Class TransData
         ' An empty recordset yields the columns with no rows.
         If rs.eof Then Return dt
 
-        '2 add Rows
+        ' add Rows
 
         Dim restColIdx As Int32
         xStart = -1
@@ -316,7 +316,7 @@ Public Class TransData
 
         Dim dtCnt As Int32
 
-        '1.2 add rows
+        ' add rows
         dtCnt = rcei + rowCntForColSum * rcHH.Count
         ' Example: blocks of 3 and 2 rows with one cross field give 5 + 1*2 = 7 rows.
         ReDim data(dtCnt - 1, dt.Columns.Count - 1)
@@ -343,7 +343,7 @@ Public Class TransData
 
             cn = rs.fieldsInt("_cn", 0)
             xStart = -1
-            '1.2.2 add row:
+            ' add row:
             For i As Int32 = 0 To rs_fldCnt - 1
                 fieldName = rs.fieldName(i)
 

@@ -15,7 +15,7 @@ Public Class TvNodeKey
 	Friend Shared Function MakeKey(tbID As Int32, subKey As String) As String
 		Dim ss As String
 
-		' 130803 只在ParseKey函数中，自行判断格式正确性，否则后面的报错提示信息没有用。
+		' 只在ParseKey函数中，自行判断格式正确性，否则后面的报错提示信息没有用。
 
 		ss = "N" & tbID
 		If subKey <> "" Then

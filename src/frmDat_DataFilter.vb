@@ -49,9 +49,7 @@ Public Class frmDat_DataFilter : Inherits BaseDialogForm
     Private Sub btnApp_Click(sender As Object, e As EventArgs) Handles btnApp.Click
         ' If GetFilter fails, the dialog stays open and the advanced-view setting is not saved.
         If Not Me.UoDataFilter.GetFilter(m_filter) Then Exit Sub
-        '20170503
         SettingXmlHelper.SaveDataFilterAdv(m_rtId, Me.UoDataFilter.AdvChecked())
-        '20170503 End
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
@@ -94,14 +92,11 @@ Public Class frmDat_DataFilter : Inherits BaseDialogForm
         If df = "" Then Err.Raise(ESEnum_Error.err_FilterNoCriteria)
 
         m_CopyFilter.DataFilter = df
-        '取消 3.4.0000 20170616 14_175_4 需求把过滤器的DESC读入到实际的数据库
         '     说明:重复使用时过滤器名称后台无需保存保留前台自动生成的过滤器名称
         '         数据维护保存以供重复使用界面完成输入,保存到数据库List_DataFilter
         '            FilterDESC字段
         m_CopyFilter.FilterDesc = DftName
 
-        '取消 3.4.0000 20170616 14_175_4
-        '20161213 3.3.5000 14_185
         If m_CopyFilterDfId = 0 Then
             ' Owner fields are set only while no filter has been saved or loaded; later saves keep
             ' them.
@@ -113,8 +108,6 @@ Public Class frmDat_DataFilter : Inherits BaseDialogForm
                 .DataType = 0
             End With
         End If
-
-        '20161213 3.3.5000 14_185
 
         If CMControl.SaveFilter(m_CopyFilter) Then
             ' Remembering DfId stops the next save from resetting the owner fields.
