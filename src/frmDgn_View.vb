@@ -21,8 +21,8 @@ Friend Class frmDgn_View
     Private mSelFilter As String '筛选条件
     Private mSelExps As String '结果数据
     Private LoadIsCmplt As Boolean
-    Private m_mid As Integer '分类Id
-    Private m_bidx As String '分类名称
+    Private m_ClassId As Integer '分类Id
+    Private m_ClassFullName As String '分类名称
     Private m_SetAcl As Boolean = False '是否设置了设计者权限
     Private ignoreJoinCond As Boolean = False
     Private expWrapper As New cExpressionWrapper
@@ -35,18 +35,18 @@ Friend Class frmDgn_View
         m_Name = sName
         ' Passing False opens the dialog with OK disabled.
         cmdOK.Enabled = b
-        m_mid = classId
+        m_ClassId = classId
 
         ' A class id of 0 means no class, and the class text stays empty.
-        If m_mid <> 0 Then
+        If m_ClassId <> 0 Then
             Dim vcRep As New ESViewClassRepo, vc As ESViewClassItem
             vcRep.Connect(gESServer, "", "")
-            vc = vcRep.GetOne(m_mid)
-            m_bidx = vc.FullName
+            vc = vcRep.GetOne(m_ClassId)
+            m_ClassFullName = vc.FullName
         Else
-            m_bidx = ""
+            m_ClassFullName = ""
         End If
-        txtClass.Text = m_bidx
+        txtClass.Text = m_ClassFullName
 
         ' id and sName are written back only on OK, while setACL is always written back.
         ShowAndReturn = Me.ShowDialog()
@@ -194,7 +194,7 @@ Err_Handle:
                 .JoinCond = ""
             End If
             .Name = txtName.Text
-            .ClassId = Me.m_mid
+            .ClassId = Me.m_ClassId
 
             Dim acls As String
             Dim idx As Integer
@@ -745,7 +745,7 @@ err:
             With m_RptView
                 .DefineType = Me.cboDirectSql.SelectedIndex
                 .Remark = txtRemark.Text
-                .ClassId = Me.m_mid
+                .ClassId = Me.m_ClassId
                 If .DefineType = CESEnum_ViewDefineType.CESEnum_ViewDefineType_Easy Then
                     .Description = txtDesc.Text
                     .SelectStmt = ""
@@ -796,10 +796,10 @@ err:
     Private Sub btnSelectClass_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectClass.Click
         Dim setACL As Boolean = False
 
-        Dim cls2 As New frmDgn_SelectViewClass
+        Dim frmClass As New frmDgn_SelectViewClass
 
-        If cls2.ShowAndReturn(m_mid, m_bidx, "", True, setACL) Then
-            Me.txtClass.Text = m_bidx
+        If frmClass.ShowAndReturn(m_ClassId, m_ClassFullName, "", True, setACL) Then
+            Me.txtClass.Text = m_ClassFullName
         End If
 
         ' Once any class dialog reports that access was set, the flag stays True for the rest of
